@@ -1,0 +1,118 @@
+using System;
+using Entity;
+using SECaching.ConfigCaching;
+using Components;
+using System.Drawing;
+using SECaching.Pool;
+using System.Data;
+using Entity.Config;
+using System.IO;
+using Entity.Enum;
+
+namespace AnalysisManage
+{
+    /// <summary>
+    /// Analyzer for downloaded images: checks size, records a Photo row, and copies the file with a
+    /// thumbnail into the target folders.
+    /// </summary>
+    class PhotoAnalyzer:IAnalyzer
+    {
+
+        private DataRow row;
+
+        #region IAnalyzer 成员
+
+        /// <summary>
+        /// 图片分析
+        /// </summary>
+        /// <param name="urlBase"></param>
+        /// <param name="DomainConfig"></param>
+        /// <returns></returns>
+        public bool Analyzing(UrlBase urlBase, DomainConfigBase DomainConfig)
+        {
+            try
+            {
+                bool Result = true;
+                // Forward slashes become backslashes and leading backslashes are trimmed, so the
+                // save path can be joined after the domain and type folders.
+                string Soureseo = ComponentCaching.DownLoadSavePath + "\\" + DomainConfig.Domain + "\\" + urlBase.FileType + "\\" + urlBase.SavePath.Replace('/', '\\').TrimStart('\\');
+                if (!File.Exists(Soureseo))
+                {
+                    urlBase.Type = (byte)URLStatus.Worth;
+                    return false;
+                }
+                FileInfo SoureseoInfo = new FileInfo(Soureseo);
+                // Files under 10000 bytes are marked TooSmall only when they have no parent GUID;
+                // processing still continues and only the return value becomes false.
+                if (SoureseoInfo.Length < 10000 && string.IsNullOrEmpty(urlBase.ParentGuid))
+                {
+                    urlBase.Type = (byte)URLStatus.TooSmall;
+                    Result = false;
+                }
+                Image SoureseoImage = System.Drawing.Image.FromFile(Soureseo);
+                if (SoureseoImage.Width < ComponentCaching.PhotoMinSize || SoureseoImage.Height < ComponentCaching.PhotoMinSize)
+                {
+                    // A parent GUID stored as the text "null" counts as missing here, but not in
+                    // the byte-size check above.
+                    if (string.IsNullOrEmpty(urlBase.ParentGuid)||urlBase.ParentGuid=="null")
+                    {
+                        urlBase.Type = (byte)URLStatus.Fail;
+                        Result = false; 
+                    }
+
+                }
+                // The image is disposed before the copy and any later delete, because the loaded
+                // image keeps its file open.
+                SoureseoImage.Dispose();
+                row = ParsingResultCache.GetRow("Photo");
+                row["SourceUrl"] = urlBase.ParentUrl;
+                row["Guid"] = urlBase.Guid;
+                row["ParentGuid"] = urlBase.ParentGuid;
+                // Link text longer than 3 characters is used as the title; otherwise the page
+                // title is used.
+                if (urlBase.LinkTitle.Length > 3)
+                {
+                    row["Title"] = urlBase.LinkTitle;
+                }
+                else
+                {
+                    row["Title"] = urlBase.Title;
+                }
+                Disk.CreateDirectory(ComponentCaching.PhotoTargetPath +"Original\\" + urlBase.SavePath);
+                System.IO.File.Copy(ComponentCaching.DownLoadSavePath + "\\" + DomainConfig.Domain + "\\" + urlBase.FileType + "\\" + urlBase.SavePath, ComponentCaching.PhotoTargetPath + "Original\\" + urlBase.SavePath);
+                row["SavePath"] = urlBase.SavePath;
+                Disk.CreateDirectory(ComponentCaching.PhotoTargetPath + "Small\\" + urlBase.SavePath);
+                Photo.CreateScaleThumbnailImage(ComponentCaching.PhotoTargetPath + "Original\\" + urlBase.SavePath, ComponentCaching.PhotoTargetPath + "Small\\" + urlBase.SavePath, (int)ComponentCaching.ThumbnailSize);
+                row["Status"] = 0;
+                ParsingResultCache.ResultAdd(row, "Photo");
+                // Success is set even when a size check failed; the return value alone carries
+                // that failure.
+                urlBase.Type = (byte)URLStatus.Success;
+                if (ComponentCaching.IsDeleteFile)
+                {
+                    System.IO.File.Delete(Soureseo);
+                }
+                return Result;
+            }
+            catch (Exception ex)
+            {
+                MessageLog.WriteLog(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ":" + System.Reflection.MethodBase.GetCurrentMethod().Name);
+                return false;
+            }
+        }
+
+        /// <summary>
+        /// 获取像素值
+        /// </summary>
+        /// <param name="bmp">图象</param>
+        /// <param name="x"></param>
+        /// <param name="y"></param>
+        /// <returns></returns>
+        int GetPixValue(Image bmp, double x, double y)
+        {
+            System.Drawing.Color pix = ((Bitmap)bmp).GetPixel((int)x, (int)y);
+            return Convert.ToInt32(pix.R) + Convert.ToInt32(pix.G) + Convert.ToInt32(pix.B);
+        }
+        #endregion
+    }
+}

@@ -1,0 +1,23 @@
+Imports Entity
+Imports BLL
+
+Partial Class AdAdmin_PasswordUpdate
+    
+    Inherits System.Web.UI.Page
+
+    Protected Sub cmdAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
+
+        Dim bllAdmin As New BLL.Admin()
+        Dim Entity As New Entity.AdminBase()
+        Entity.AdminID = CStr(Session("AdminID"))
+        Entity.Password = CShared.MD5(Entity.AdminID.ToLower + "PASSWORD_SALT_PLACEHOLDER" + txtPassword.Text)
+
+        If bllAdmin.PasswordUpdate(Entity) Then
+            lblMessage.Text = "已更新成功"
+            txtPassword.Text = ""
+            txtRePassword.Text = ""
+
+        End If
+
+    End Sub
+End Class

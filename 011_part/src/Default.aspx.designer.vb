@@ -1,0 +1,105 @@
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class Default2
+
+    '''<summary>
+    '''Head1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents Head1 As Global.System.Web.UI.HtmlControls.HtmlHead
+
+    '''<summary>
+    '''Head2 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents Head2 As Global.Controls_head
+
+    '''<summary>
+    '''tblMessage 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents tblMessage As Global.System.Web.UI.HtmlControls.HtmlTable
+
+    '''<summary>
+    '''dtlArticle 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents dtlArticle As Global.System.Web.UI.WebControls.DataList
+
+    '''<summary>
+    '''lblPage 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents lblPage As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''lblHotKeyword 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents lblHotKeyword As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''tblResult 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents tblResult As Global.System.Web.UI.HtmlControls.HtmlTable
+
+    '''<summary>
+    '''Foot1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents Foot1 As Global.Controls_Foot
+
+    '''<summary>
+    '''form1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+
+    '''<summary>
+    '''提供对强类型 Profile 对象的应用程序特定实例的访问。
+    '''</summary>
+    Protected ReadOnly Property Profile() As Global.System.Web.Profile.DefaultProfile
+        Get
+            Return CType(Context.Profile, Global.System.Web.Profile.DefaultProfile)
+        End Get
+    End Property
+
+    '''<summary>
+    '''提供对强类型 Application 对象的应用程序特定实例的访问。
+    '''</summary>
+    Protected ReadOnly Property ApplicationInstance() As Global.ASP.global_asax
+        Get
+            Return CType(Context.ApplicationInstance, Global.ASP.global_asax)
+        End Get
+    End Property
+End Class

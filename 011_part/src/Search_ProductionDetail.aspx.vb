@@ -1,0 +1,31 @@
+Imports System.Text.RegularExpressions
+Imports Lucene.Net.Analysis.Standard
+Imports System.Text
+
+Partial Public Class Search_ProductionDetail
+    Inherits System.Web.UI.Page
+
+    Public PageTitle As String
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim s As LuceneDAL.Snapshot
+        Dim SnapsDic As Dictionary(Of String, String)
+        If Not Page.IsPostBack Then
+            If Not String.IsNullOrEmpty(Request.QueryString("Guid")) And Not String.IsNullOrEmpty(Request.QueryString("ParsingType")) Then
+                s = New LuceneDAL.Snapshot
+                SnapsDic = s.GetSnapshot(Request.QueryString("ParsingType"), Request.QueryString("Guid"))
+                If Not SnapsDic Is Nothing Then
+                    PageTitle = Regex.Replace(SnapsDic("Name"), "<.*?>", "")
+                    lblTitle.Text = PageTitle
+                    Dim sbContent As New StringBuilder
+                    For Each strKey As String In SnapsDic.Keys
+                        If strKey <> "Name" Then
+                            sbContent.Append(SnapsDic(strKey) + "<br>")
+                        End If
+                    Next
+                    lblContent.Text = sbContent.ToString()
+                End If
+            End If
+        End If
+    End Sub
+
+End Class

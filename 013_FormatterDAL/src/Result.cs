@@ -1,0 +1,52 @@
+using System;
+using System.Data;
+using System.IO;
+using System.Runtime.Serialization.Formatters.Binary;
+using Components;
+using SECaching;
+namespace FormatterDAL
+{
+    public class Result
+    {
+        public string ResultAdd(DataTable Table, string ParsingType)
+        {
+            try
+            {
+
+                BinaryFormatter binFormatter = new BinaryFormatter();
+                string FilePath = CreateSavePath(ParsingType);
+                Disk.CreateDirectory(ConfigCaching.ComponentCaching.ResultSavePath + FilePath);
+                FileStream filestream = new FileStream(ConfigCaching.ComponentCaching.ResultSavePath + FilePath, FileMode.Create);
+                binFormatter.Serialize(filestream, Table);
+                filestream.Close();
+                return FilePath;
+            }
+            catch (Exception ex)
+            {
+                MessageLog.WriteLog(ex.Message + ex.StackTrace, "Result/ResultAdd");
+                return "";
+            }
+        }
+        public DataTable ReadResult(string ParsingType)
+        {
+            return null;
+        }
+        public DataTable ReadResult(string FilePath, string ParsingType)
+        {
+            BinaryFormatter binFormatter = new BinaryFormatter();
+            using (FileStream filestream = new FileStream(ConfigCaching.ComponentCaching.ResultSavePath + FilePath, FileMode.Open))
+            {
+                filestream.Seek(0, SeekOrigin.Begin);
+                DataTable objectForSerial = (DataTable)binFormatter.Deserialize(filestream);
+                return objectForSerial;
+            }
+        }
+        private string CreateSavePath(string ParsingType)
+        {
+            string FilePath = ParsingType ;
+            DateTime Now = System.DateTime.Now;
+            FilePath = ParsingType + @"\" + Now.ToShortDateString() + @"\" +Now.ToShortTimeString().Replace(":","")+Now.Millisecond+ ".bin";
+            return FilePath;
+        }
+    }
+}

@@ -1,0 +1,21 @@
+using System;
+
+using System.Configuration;
+
+namespace SECaching
+{
+    /// <summary>
+    /// 配置文件依赖
+    /// </summary>
+    internal class SearchConfigDependency : FileDependency
+    {
+        /// <summary>        
+        /// <paramRemore name="Type">类型</paramRemore>
+        /// <paramRemore name="Name">名称</paramRemore>
+        public SearchConfigDependency(string Type, string Name)
+            : base(new string[1] { ConfigurationManager.AppSettings["ConfigPath"].ToString() + Type + "/" + Name + ".xml" })
+        {
+            
+        }
+    }
+}

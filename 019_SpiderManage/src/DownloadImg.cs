@@ -1,0 +1,53 @@
+using System;
+using System.Net;
+using System.Drawing ;
+using System.Drawing.Imaging;
+using System.IO;
+namespace SpiderManage
+{
+	/// <summary>
+	/// Image downloader: decodes the response as a bitmap and re-saves it, so the file is only
+	/// written when the body is a readable image.
+	/// </summary>
+	public class DownloadImg : IDownloadFile
+	{
+
+
+		/// <summary>
+		/// 下载图片
+		/// </summary>
+		/// <param name="url"></param>
+		/// <param name="path"></param>
+		/// <returns></returns>
+		public bool Download(string Url, string Path, DownloadLogin Login)
+		{
+			bool result = true;
+
+			// An existing file counts as done and is never downloaded again.
+			if (System.IO.File.Exists(Path) == true)
+			{
+				return true;
+			}
+			try
+			{
+				WebRequest request = WebRequest.Create(Url);
+				// Timeout is 150 seconds.
+				request.Timeout = 1000 * 150;
+				HttpWebResponse response = (HttpWebResponse)request.GetResponse();
+				//创建本地文件写入流
+				System.Drawing.Image sourimg = new System.Drawing.Bitmap(response.GetResponseStream());
+				sourimg.Save(Components.Disk.CheckAndCreatFile(Path,true));
+			}
+			catch (Exception e)
+			{
+
+				Components.MessageLog.WriteLog(e,System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ":" + System.Reflection.MethodBase.GetCurrentMethod().Name);
+				// Any network, decoding or disk error becomes a false result for the caller's
+				// failure count.
+				result = false;
+			}
+			return result;
+		}
+
+	}
+}
