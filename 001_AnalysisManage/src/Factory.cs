@@ -9,12 +9,12 @@ namespace AnalysisManage
         public static FieldMatch.FieldMatch CreateFieldMatch(MatchModeOption MatchMode, TextFieldBase TextField)
         {
             // Only "Nothing" infers a mode. Parameters win first, so any field with parameters
-            // becomes Parameters. If no rule applies, the mode stays Nothing.
+            // becomes Regex. If no rule applies, the mode stays Nothing.
             if (MatchMode.ToString() == "Nothing")
             {
                 if (!string.IsNullOrEmpty(TextField.Parameters))
                 {
-                    MatchMode = MatchModeOption.Parameters;
+                    MatchMode = MatchModeOption.Regex;
                 }
                 else if (!string.IsNullOrEmpty(TextField.BeginTag) && !string.IsNullOrEmpty(TextField.EndTag))
                 {

@@ -49,7 +49,7 @@ namespace AnalysisManage
                     urlBase.Type = (byte)URLStatus.TooSmall;
                     Result = false;
                 }
-                Image SoureseoImage = System.Drawing.Image.FromFile(Soureseo);
+                Image SoureseoImage = System.Drawing.Image.FromFile(Soureseo.Replace('\\', System.IO.Path.DirectorySeparatorChar));
                 if (SoureseoImage.Width < ComponentCaching.PhotoMinSize || SoureseoImage.Height < ComponentCaching.PhotoMinSize)
                 {
                     // A parent GUID stored as the text "null" counts as missing here, but not in

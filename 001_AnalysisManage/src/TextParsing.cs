@@ -129,7 +129,7 @@ namespace AnalysisManage
                         Status = 0;
                     }   
                     // Status 5 marks the primary row of a multi-group parse; status 2 marks a row
-                    // that has a field with no catalog; otherwise 0.
+                    // that has a field to match to a catalog (auto-match reads 2); otherwise 0.
                     if (fieldGroupBase.IsPrimary&&textParsingBase.FieldGroups.Count>1)
                     {
                         Status = 5;
@@ -156,7 +156,7 @@ namespace AnalysisManage
                         {
                             objColumn = o.ToString();
                         }
-                        if (Status == 0 && string.IsNullOrEmpty(textfileField.Field.MatchCatalog))
+                        if (Status == 0 && !string.IsNullOrEmpty(textfileField.Field.MatchCatalog) && textfileField.Field.MatchCatalog != "无")
                         {
                             Status = 2;
                         }

@@ -59,6 +59,8 @@ Public Class SearchAdmin_DomainAdd
                     Me.txtPR.Text = domainBase.PR
                     Me.txtDomain.Enabled = False
                     Me.txtName.Text = domainBase.Name
+                    Me.txtParentDomain.Text = domainBase.ParentDomain
+                    Me.txtTagName.Text = domainBase.TagName
                     Me.txtPeriods.Text = domainBase.Periods
                     ' The stored status must match an item value in ddlStatus. Otherwise
                     ' FindByValue returns Nothing and this line throws.

@@ -299,9 +299,9 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
 
                 If (Not textField.BeginTag = String.Empty) Or (Not textField.EndTag = String.Empty) Or (Not textField.Parameters = String.Empty) Then
                     If (Not textField.Parameters = String.Empty) Then
-                        textField.MatchMode = MatchModeOption.WildcardParametersMode
+                        textField.MatchMode = MatchModeOption.Regex
                     Else
-                        textField.MatchMode = MatchModeOption.NormalMode
+                        textField.MatchMode = MatchModeOption.General
                     End If
                     fieldGroup.TextFields.Add(textField)
                 End If

@@ -157,7 +157,7 @@ namespace BLL
             domainBase.DomainName = strDomain;
             // Sends only the name and the DownloadBad status; the data layer gets no other domain
             // fields.
-            domainBase.Status = (byte)Status.DownloadBad;
+            domainBase.Status = (byte)Entity.EnumOption.DomainStatus.DownloadBad;
             return DownloadStatusChange(domainBase);
         }
 

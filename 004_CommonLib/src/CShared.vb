@@ -873,4 +873,11 @@ Public Class CShared
         GetPcInfo = GetPcInfo & "ip:" & GetIpList() & NewRow(1)
         GetPcInfo = GetPcInfo & "ide:" & GegIDEInfo() & NewRow(1)
     End Function
+    ''' <summary>
+    ''' 输出提示框脚本
+    ''' </summary>
+    ''' <param name="Message">提示内容</param>
+    Shared Sub OutAlert(ByVal Message As String)
+        System.Web.HttpContext.Current.Response.Write("<script>alert('" & Message & "')</script>")
+    End Sub
 End Class

@@ -39,8 +39,8 @@ namespace Components
         public static bool DiskFreeSpaceCheck(string FilePath)
         {
             // Keeps the drive letter before the colon, so "D:\data" checks drive "D". A path
-            // without a colon makes Substring throw.
-            FilePath = FilePath.Substring(0, FilePath.IndexOf(":"));
+            // without a colon (Unix) is checked as it is.
+            if (FilePath.IndexOf(":") > 0) FilePath = FilePath.Substring(0, FilePath.IndexOf(":"));
             DriveInfo drivei = new DriveInfo(FilePath);
 
             // Needs strictly more than 200,000,000 bytes free.

@@ -316,7 +316,7 @@ namespace Components
                 #endregion
 
                 #region 计算图像高度和宽度
-                srcImage = System.Drawing.Image.FromFile(SourcePath);
+                srcImage = System.Drawing.Image.FromFile(SourcePath.Replace('\\', System.IO.Path.DirectorySeparatorChar));
                 // The rule here is the reverse of the cropping method. The image fits inside a
                 // ThumbnailSize square, the longer side equals ThumbnailSize, and nothing is
                 // cropped.
@@ -334,7 +334,7 @@ namespace Components
                 desImage = srcImage.GetThumbnailImage(tempWidth, tempHeight,
                      imgcallback, System.IntPtr.Zero);
                 //保存图片
-                desImage.Save(SavePath, imageFormat, jpgParams);
+                desImage.Save(SavePath.Replace('\\', System.IO.Path.DirectorySeparatorChar), imageFormat, jpgParams);
                 desImage.Dispose();
                 desImage = null;
                 imgcallback = null;

@@ -3,7 +3,7 @@ using System.Data;
 using System.IO;
 using System.Runtime.Serialization.Formatters.Binary;
 using Components;
-using SECaching;
+using ConfigCaching = SECaching.ConfigCaching;
 namespace FormatterDAL
 {
     public class Result

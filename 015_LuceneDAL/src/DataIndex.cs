@@ -45,7 +45,7 @@ namespace LuceneDAL
                 Components.MessageLog.WriteLog("类型配置文件与提交的数据表中有列不一致,"
                     + "请通过管理界面操作同步配置文件列与数据表的列,类型名为：" + DataType
                     + " 索引服务因此被暂停，请更新后重启服务!"
-                    , "索引服务/DataIndex/Index", ErrorLevel.Major);
+                    , "索引服务/DataIndex/Index", ErrorLevel.Height);
                 // The service is stopped before returning so that later batches of the same type
                 // are not indexed against the mismatched configuration.
                 ComponentCaching.StopIndexService();

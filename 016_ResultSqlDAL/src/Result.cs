@@ -224,13 +224,13 @@ namespace ResultSqlDAL
         /// <returns></returns>
         public DataTable ReadMatch(string ParsingType, Dictionary<string,string> MatchColumns)
         {
-            // Only rows with Status=2 are returned, and at most 200 per call. The values of
-            // MatchColumns are column names spliced in raw, and the keys are ignored. A null
+            // Only rows with Status=2 are returned, and at most 200 per call. The keys of
+            // MatchColumns (the field names) are column names spliced in raw. A null
             // MatchColumns throws.
             string SQL = "SELECT top 200 Guid,Status";
             foreach (string key in MatchColumns.Keys)
             {
-                SQL = SQL + "," + MatchColumns[key].ToString();
+                SQL = SQL + "," + key;
             }
             SQL = SQL + " FROM Result_" + ParsingType + " WHERE Status=" + 2.ToString();
             DataSet ds = DBUtility.SqlHelper.ExecuteDataSet(SECaching.ConfigCaching.ComponentCaching.ResultConnString, CommandType.Text, SQL);

@@ -6,7 +6,7 @@ using Lucene.Net.Documents;
 using Lucene.Net.Index;
 using Lucene.Net.Analysis;
 using Lucene.Net.Store;
-using Lucene.Net.Analysis.Chinese.Paragraph.SingletonParagraph;
+using static Lucene.Net.Analysis.Chinese.Paragraph.SingletonParagraph;
 using Entity.AutoMatch;
 namespace SECaching
 {

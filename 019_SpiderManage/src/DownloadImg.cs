@@ -36,7 +36,7 @@ namespace SpiderManage
 				HttpWebResponse response = (HttpWebResponse)request.GetResponse();
 				//创建本地文件写入流
 				System.Drawing.Image sourimg = new System.Drawing.Bitmap(response.GetResponseStream());
-				sourimg.Save(Components.Disk.CheckAndCreatFile(Path,true));
+				sourimg.Save(Components.Disk.CheckAndCreatFile(Path,true).Replace('\\', System.IO.Path.DirectorySeparatorChar));
 			}
 			catch (Exception e)
 			{

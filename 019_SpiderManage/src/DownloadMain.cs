@@ -1,6 +1,8 @@
 using System;
 using ServiceManage;
 using SECaching;
+using ConfigCaching = SECaching.ConfigCaching;
+using Pool = SECaching.Pool;
 namespace SpiderManage
 {
 	/// <summary>

@@ -162,7 +162,7 @@ namespace SpiderManage
 				string root = System.IO.Path.GetFullPath(folder);
 				// Without a trailing separator, a sibling such as "img2" would pass the prefix
 				// test for "img".
-				if (!root.EndsWith("\\")) root += "\\";
+				if (!root.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString())) root += System.IO.Path.DirectorySeparatorChar;
 				return System.IO.Path.GetFullPath(file).StartsWith(root, StringComparison.OrdinalIgnoreCase);
 			}
 			catch (Exception)

@@ -23,11 +23,11 @@ namespace AutoMatchManage
                 return;
             }
             result = new BLL.Result();
-            // Loops until ReadMatch returns null. Each batch is written back before the next read.
+            // Loops until ReadMatch returns null or no rows. Each batch is written back before the next read.
             while (true)
             {
                 DataTable table = result.ReadMatch(ParsingType, dicMatchColumns);
-                if (table == null)//match done
+                if (table == null || table.Rows.Count == 0)//match done
                 {                    
                     return;
                 }
@@ -62,11 +62,11 @@ namespace AutoMatchManage
                         }
                     }
                 }
-                // A row is HasMatch only if every matched column got a result. A single miss makes
+                // A row goes back to Default (to be indexed) only if every matched column got a result. A single miss makes
                 // it MatchFail.
                 if (isMatch)
                 {
-                    row["Status"] = Entity.EnumOption.ResultStatusOption.HasMatch;
+                    row["Status"] = Entity.EnumOption.ResultStatusOption.Default;
                 }
                 else
                 {

@@ -4,7 +4,6 @@ using System.Configuration;
 using IDAL;
 using Entity.SearchConfig;
 using Components;
-using Entity.SortConfig;
 using Entity.Config;
 namespace XMLDAL
 {

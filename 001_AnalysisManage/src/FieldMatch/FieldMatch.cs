@@ -1,4 +1,5 @@
 using System;
+using Components;
 using Entity.Config;
 using System.Text.RegularExpressions;
 

@@ -17,6 +17,10 @@ namespace Entity.EnumOption
         /// <summary>
         /// 删除
         /// </summary>
-        Deleted = 3
+        Deleted = 3,
+        /// <summary>
+        /// 下载错误
+        /// </summary>
+        DownloadBad = 4
     }
 }

@@ -1,0 +1,3 @@
+<%@ Control Language="C#" Inherits="SoldaLia.AdminFoot" %>
+<hr />
+<div>后台管理</div>
