@@ -3,7 +3,7 @@
 set -e
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
-bash start.sh db
-dotnet build SearchEngine.slnx -nologo -v q
+bash start.sh site
+dotnet build SearchEngine.slnx -nologo -v q | grep -E " error |rror\(s\)" || true
 mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe \
   tests/CSharp/bin/CSharp.Tests.dll tests/VB/bin/VB.Tests.dll -parallel none

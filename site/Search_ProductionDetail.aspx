@@ -3,7 +3,7 @@
 <%@ Register TagPrefix="uc" TagName="Foot" Src="~/Controls/Foot.ascx" %>
 <!DOCTYPE html>
 <html>
-<head id="Head1" runat="server"><title>快照</title></head>
+<head id="Head1" runat="server"><title><%= PageTitle %> 快照</title></head>
 <body>
 <form id="form1" runat="server">
 <uc:head ID="Head2" runat="server" />

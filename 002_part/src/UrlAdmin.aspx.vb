@@ -14,7 +14,12 @@ Partial Class SearchAdmin_UrlAdmin
 
     End Sub
     Private Sub bind()
-
+        Dim bllDomain As New BLL.Domain()
+        Dim rst As DataSet
+        rst = bllDomain.GetDomain(CShort(ddlStatus.SelectedValue))
+        rst.Tables(0).DefaultView.RowFilter = "Domain LIKE '%" & txtKeyword.Text.Replace("'", "''") & "%'"
+        grdList.DataSource = rst.Tables(0).DefaultView
+        grdList.DataBind()
     End Sub
     Protected Sub grdList_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs) Handles grdList.PageIndexChanging
         ' Set PageIndex before rebinding so the grid shows the requested page.
@@ -29,7 +34,10 @@ Partial Class SearchAdmin_UrlAdmin
     End Sub
 
     Protected Sub grdList_RowDeleting(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewDeleteEventArgs) Handles grdList.RowDeleting
-
+        Dim bllDomain As New BLL.Domain
+        If (bllDomain.Delete(grdList.DataKeys(e.RowIndex).Value.ToString())) Then
+            bind()
+        End If
     End Sub
 
     Protected Sub grdList_RowEditing(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewEditEventArgs) Handles grdList.RowEditing

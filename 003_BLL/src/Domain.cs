@@ -155,9 +155,9 @@ namespace BLL
         {
             DomainBase domainBase = new DomainBase();
             domainBase.DomainName = strDomain;
-            // Sends only the name and the DownloadBad status; the data layer gets no other domain
-            // fields.
+            // Sends the name, the DownloadBad status and the time of the failure.
             domainBase.Status = (byte)Entity.EnumOption.DomainStatus.DownloadBad;
+            domainBase.Lasttime = DateTime.Now;
             return DownloadStatusChange(domainBase);
         }
 

@@ -11,7 +11,7 @@ Partial Public Class Controls_head
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Search1 As Global.Controls_Search
+    Protected WithEvents Search1 As Global.SoldaLia.Controls_Search
 
     '''<summary>
     '''Profile property.

@@ -73,7 +73,7 @@ Partial Class Default2
         End If
 
         For i = beginPage To endPage
-            sb.Append(" <a href=Production.aspx?Key=" & Server.UrlEncode(Request.QueryString("Key").Trim) & "&ParsingType=Production&PageIndex=" & i.ToString & "> ")
+            sb.Append(" <a href=Default.aspx?Key=" & Server.UrlEncode(Request.QueryString("Key").Trim) & "&ParsingType=" & Server.UrlEncode(Request.QueryString("ParsingType").Trim) & "&PageIndex=" & i.ToString & "> ")
             If i = currentPage Then  '当前页码加粗显示
                 sb.Append("<b>" & i.ToString & "</b>")
             Else

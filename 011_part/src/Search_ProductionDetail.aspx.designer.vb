@@ -47,7 +47,7 @@ Partial Class Search_ProductionDetail
     '''自动生成的字段。
     '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
     '''</remarks>
-    Protected WithEvents Foot1 As Global.Controls_Foot
+    Protected WithEvents Foot1 As Global.SoldaLia.Controls_Foot
 
     '''<summary>
     '''form1 控件。

@@ -14,11 +14,13 @@ Partial Public Class Search_ProductionDetail
                 s = New LuceneDAL.Snapshot
                 SnapsDic = s.GetSnapshot(Request.QueryString("ParsingType"), Request.QueryString("Guid"))
                 If Not SnapsDic Is Nothing Then
-                    PageTitle = Regex.Replace(SnapsDic("Name"), "<.*?>", "")
+                    ' a type with no Name field (Article, Photo) takes its first stored field as the title
+                    Dim strName As String = If(SnapsDic.ContainsKey("Name"), "Name", SnapsDic.Keys.First())
+                    PageTitle = Regex.Replace(SnapsDic(strName), "<.*?>", "")
                     lblTitle.Text = PageTitle
                     Dim sbContent As New StringBuilder
                     For Each strKey As String In SnapsDic.Keys
-                        If strKey <> "Name" Then
+                        If strKey <> strName Then
                             sbContent.Append(SnapsDic(strKey) + "<br>")
                         End If
                     Next

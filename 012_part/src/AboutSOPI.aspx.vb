@@ -11,8 +11,8 @@ Public Class about2_AboutSOPI
     ''' <summary>
     ''' The field name must match the menu's ID in the markup, or the field stays Nothing.
     ''' </summary>
-    Protected WithEvents AboutMenu1 As Global.Controls_AboutMenu
-    Protected WithEvents Foot1 As Global.Controls_Foot
+    Protected WithEvents AboutMenu1 As Global.SoldaLia.Controls_AboutMenu
+    Protected WithEvents Foot1 As Global.SoldaLia.Controls_Foot
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
     Protected ReadOnly Property Profile() As Global.System.Web.Profile.DefaultProfile

@@ -30,7 +30,7 @@ Partial Public Class about2_AboutSOPI2
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents AboutMenu1 As Global.Controls_AboutMenu
+    Protected WithEvents AboutMenu1 As Global.SoldaLia.Controls_AboutMenu
 
     '''<summary>
     '''Foot1 control.
@@ -39,7 +39,7 @@ Partial Public Class about2_AboutSOPI2
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Foot1 As Global.Controls_Foot
+    Protected WithEvents Foot1 As Global.SoldaLia.Controls_Foot
 
     '''<summary>
     '''form1 control.

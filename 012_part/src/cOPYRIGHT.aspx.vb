@@ -8,7 +8,7 @@ Public Class about2_cOPYRIGHT
 
     Protected WithEvents Head1 As Global.System.Web.UI.HtmlControls.HtmlHead
     Protected WithEvents Head2 As Global.Controls_head
-    Protected WithEvents Foot1 As Global.Controls_Foot
+    Protected WithEvents Foot1 As Global.SoldaLia.Controls_Foot
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
     Protected ReadOnly Property Profile() As Global.System.Web.Profile.DefaultProfile

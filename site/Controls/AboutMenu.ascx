@@ -1,4 +1,4 @@
-<%@ Control Language="C#" Inherits="Controls_AboutMenu" %>
+<%@ Control Language="C#" Inherits="SoldaLia.Controls_AboutMenu" %>
 <div>
 <a href="index.aspx">介绍</a> |
 <a href="AboutSOPI.aspx">系统</a> |

@@ -20,10 +20,13 @@
 </asp:DropDownList>
 关键字：<asp:TextBox ID="txtKeyword" runat="server" />
 <asp:Button ID="Button2" runat="server" Text="搜索" /></div>
-<asp:GridView ID="grdList" runat="server" AllowPaging="true" PageSize="10">
+<asp:GridView ID="grdList" runat="server" DataKeyNames="Domain" AutoGenerateColumns="false" AllowPaging="true" PageSize="10">
 <Columns>
+<asp:BoundField DataField="Domain" HeaderText="域名" />
+<asp:BoundField DataField="Name" HeaderText="名称" />
+<asp:BoundField DataField="Status" HeaderText="状态" />
 <asp:ButtonField CommandName="Edit" Text="修改" />
-<asp:ButtonField CommandName="Cancel" Text="网址" />
+<asp:HyperLinkField DataNavigateUrlFields="Domain" DataNavigateUrlFormatString="DomainUrl.aspx?Domain={0}" Text="网址" />
 <asp:ButtonField CommandName="Delete" Text="删除" />
 </Columns>
 </asp:GridView>

@@ -9,9 +9,6 @@ using Entity.Config;
 using SECaching.ConfigCaching;
 using Xunit;
 
-// The tests share one database and one index folder: run them one at a time.
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
-
 /// <summary>
 /// The background services (V1-V5) through their own code, on the local site tests/site served at 127.0.0.1:8081
 /// (started by .ci/run), with the domain added through BLL as the admin pages add it.
