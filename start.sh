@@ -50,7 +50,7 @@ up 8081 || nginx -p "$PWD/tests/site/" -c nginx.conf
 
 # The services host (spider, analysis, index, auto-match); stop it with: kill $(cat run/services.pid)
 if ! [ -f run/services.pid ] || ! kill -0 $(cat run/services.pid) 2>/dev/null; then
-  (cd out && setsid nohup mono ServicesHost.exe > ../run/log/services.log 2>&1 < /dev/null & echo $! > ../run/services.pid)
+  cd out; setsid nohup mono ServicesHost.exe > ../run/log/services.log 2>&1 < /dev/null & echo $! > ../run/services.pid; cd ..
 fi
 echo "Search:        http://127.0.0.1:8080/Default.aspx"
 echo "Admin console: http://127.0.0.1:8080/SearchEngineAdmin/AdminLog.aspx"

@@ -295,6 +295,8 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
                 textField.Field = field
 
                 textField.Parameters = CType(gdvField.Rows(idx).FindControl("txtParameters"), TextBox).Text
+                textField.BeginTag = CType(gdvField.Rows(idx).FindControl("txtBegin"), TextBox).Text
+                textField.EndTag = CType(gdvField.Rows(idx).FindControl("txtEnd"), TextBox).Text
 
 
                 If (Not textField.BeginTag = String.Empty) Or (Not textField.EndTag = String.Empty) Or (Not textField.Parameters = String.Empty) Then

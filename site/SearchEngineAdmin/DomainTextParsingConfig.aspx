@@ -56,13 +56,13 @@
 <Columns>
 <asp:TemplateField HeaderText="字段"><ItemTemplate><%# CreateFieldName(Convert.ToString(Eval("Name")), Convert.ToString(Eval("Description")), Convert.ToBoolean(Eval("IsNull"))) %></ItemTemplate></asp:TemplateField>
 <asp:TemplateField HeaderText="组"><ItemTemplate><asp:DropDownList ID="ddlGroupList" runat="server" DataTextField="Name" /></ItemTemplate></asp:TemplateField>
-<asp:TemplateField HeaderText="开始符"><ItemTemplate><asp:TextBox ID="txtBegin" runat="server" TextMode="MultiLine" /></ItemTemplate></asp:TemplateField>
-<asp:TemplateField HeaderText="结束符"><ItemTemplate><asp:TextBox ID="txtEnd" runat="server" TextMode="MultiLine" /></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="开始符"><ItemTemplate><asp:TextBox ID="txtBegin" runat="server" /></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="结束符"><ItemTemplate><asp:TextBox ID="txtEnd" runat="server" /></ItemTemplate></asp:TemplateField>
 <asp:TemplateField HeaderText="生成方式"><ItemTemplate><asp:DropDownList ID="ddlCreateMode" runat="server">
 <asp:ListItem Value="0" Text="一般" />
 <asp:ListItem Value="1" Text="区间" />
 </asp:DropDownList></ItemTemplate></asp:TemplateField>
-<asp:TemplateField HeaderText="表达式"><ItemTemplate><asp:TextBox ID="txtParameters" runat="server" TextMode="MultiLine" Columns="50" /></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="表达式"><ItemTemplate><asp:TextBox ID="txtParameters" runat="server" Columns="50" /></ItemTemplate></asp:TemplateField>
 </Columns>
 </asp:GridView>
 <asp:Button ID="cmdSave" runat="server" Text="保存" />
