@@ -128,6 +128,19 @@ public class DatabaseTests
         Assert.True(domain.Delete(d));
     }
 
+    // V1: a domain whose downloads keep failing is marked bad (4): listed under 4, no longer handed out.
+    [Fact]
+    public void DomainErrorMarksDomainBad()
+    {
+        string d = Add(Unique("bad"));
+        Assert.True(domain.DomainError(d));
+        Assert.Equal((byte)4, domain.Load(d).Status);
+        Assert.Contains(d, Domains(domain.GetDomain(4)));
+        Assert.DoesNotContain(d, Drain(domain.DownloadLoad));
+        domain.DownloadStatusReset();
+        Assert.True(domain.Delete(d));
+    }
+
     // A10: a blocked domain is added, found by keyword and deleted.
     [Fact]
     public void ShieldDomainAddedFoundAndDeleted()
