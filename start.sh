@@ -42,6 +42,7 @@ mkdir -p run/nginx-site && ln -sfn ../out site/bin
 if ! up 9080; then
   (cd site && setsid nohup fastcgi-mono-server4 /applications=/:"$PWD" /socket=tcp:127.0.0.1:9080 > ../run/log/fastcgi-mono.log 2>&1 < /dev/null &)
   wait_port 9080
+else touch site/web.config   # a running site reloads the new build
 fi
 up 8080 || nginx -p "$PWD/" -c conf/nginx-site.conf
 # the small local site the spider crawls in tries and tests (tests/site) on 127.0.0.1:8081

@@ -356,6 +356,7 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
                                 CType(gdvField.Rows(idx).FindControl("txtBegin"), TextBox).Text = tf.BeginTag
                                 CType(gdvField.Rows(idx).FindControl("txtEnd"), TextBox).Text = tf.EndTag
                                 CType(gdvField.Rows(idx).FindControl("txtParameters"), TextBox).Text = tf.Parameters
+                                CType(gdvField.Rows(idx).FindControl("ddlGroupList"), DropDownList).SelectedValue = fieldgroup.Name
                                 Exit For
                             End If
                         Next

@@ -6,11 +6,11 @@ Imports Xunit
 Public Class AdminTests
     Private Const Site As String = "http://127.0.0.1:8080/SearchEngineAdmin/"
     Private ReadOnly cookies As New System.Net.CookieContainer
-    Private page, url As String
+    Friend page, url As String
     ' the site's ConfigPath (web.config: ../run/config/ from site/)
-    Private Shared ReadOnly DomainConfig As String = AppDomain.CurrentDomain.BaseDirectory + "/../../../run/config/DomainConfig/"
+    Friend Shared ReadOnly DomainConfig As String = AppDomain.CurrentDomain.BaseDirectory + "/../../../run/config/DomainConfig/"
 
-    Private Function Open(ByVal path As String, Optional ByVal form As String = Nothing) As String
+    Friend Function Open(ByVal path As String, Optional ByVal form As String = Nothing) As String
         Dim req As System.Net.HttpWebRequest = CType(System.Net.WebRequest.Create(New Uri(New Uri(Site), path)), System.Net.HttpWebRequest)
         req.CookieContainer = cookies
         If form IsNot Nothing Then
@@ -27,9 +27,9 @@ Public Class AdminTests
     End Function
 
     ' The form's fields as the page shows them (text, hidden, ticked boxes, chosen options), then the given name/value pairs.
-    Private Function Post(ByVal ParamArray fields() As String) As String
+    Friend Function Post(ByVal ParamArray fields() As String) As String
         Dim form As New Dictionary(Of String, String)
-        For Each m As Match In Regex.Matches(page, "<input ([^>]*)>")
+        For Each m As Match In Regex.Matches(page, "<input ((?:[^>""]|""[^""]*"")*)>")
             Dim a As String = m.Groups(1).Value
             Dim name As Match = Regex.Match(a, "name=""([^""]*)""")
             If name.Success AndAlso Not Regex.IsMatch(a, "type=""(submit|checkbox|radio)""") OrElse a.Contains("checked") Then
@@ -51,21 +51,21 @@ Public Class AdminTests
         Return Open(New Uri(New Uri(url), System.Net.WebUtility.HtmlDecode(Regex.Match(page, "<form [^>]*action=""([^""]*)""").Groups(1).Value)).ToString(), String.Join("&", body))
     End Function
 
-    Private Function LogIn(ByVal password As String) As Boolean
+    Friend Function LogIn(ByVal password As String) As Boolean
         Open("AdminLog.aspx")
         Post("txtUserID", "admin", "txtPassword", password, "Button1", "登录")
         Return url.EndsWith("/DomainList.aspx")
     End Function
 
     ' A5's page: a domain stopped (status 2), so the spider leaves it alone.
-    Private Sub AddDomain(ByVal domain As String, ByVal ParamArray fields() As String)
+    Friend Sub AddDomain(ByVal domain As String, ByVal ParamArray fields() As String)
         Open("DomainAdd.aspx")
         Dim all As New List(Of String)(New String() {"txtDomain", domain, "txtName", domain, "txtParentDomain", "test", "ddlStatus", "2", "cmdAdd", "添加"})
         all.AddRange(fields)
         Post(all.ToArray())
     End Sub
 
-    Private Function ListedDomains() As List(Of String)
+    Friend Function ListedDomains() As List(Of String)
         Dim rows As New List(Of String)
         For Each m As Match In Regex.Matches(page, "<tr>\s*<td>([^<]*)</td>")
             rows.Add(m.Groups(1).Value)
@@ -74,7 +74,7 @@ Public Class AdminTests
     End Function
 
     ' A4's delete link of the row that lists the domain, on the current page of the list.
-    Private Sub DeleteDomain(ByVal domain As String)
+    Friend Sub DeleteDomain(ByVal domain As String)
         Post("__EVENTTARGET", "grdList", "__EVENTARGUMENT", "Delete$" & ListedDomains().IndexOf(domain))
     End Sub
 
