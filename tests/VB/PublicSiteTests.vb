@@ -3,16 +3,29 @@ Imports Xunit
 
 ' S1-S4 on the running public site (start.sh: nginx on 127.0.0.1:8080 -> fastcgi-mono-server4).
 Public Class PublicSiteTests
+    Implements IDisposable
     Private Const Site As String = "http://127.0.0.1:8080/"
 
     ' The tests' ConfigPath (App.config) gets the site's config folder, so the index service's own code writes the
-    ' rows into the index the site searches (its IndexSavePath).
-    Shared Sub New()
-        Dim source As String = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../run/config/")
+    ' rows into the index the site searches (its IndexSavePath), under a type of their own: a copy of Article.
+    Private Shared ReadOnly Source As String = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../run/config/")
+
+    Public Sub New()
+        For Each folder As String In New String() {"ParsingType/", "SearchConfig/"}
+            System.IO.File.Copy(Source + folder + "Article.xml", Source + folder + "SiteTest.xml", True)
+        Next
         Dim target As String = System.Configuration.ConfigurationManager.AppSettings("ConfigPath")
-        For Each file As String In System.IO.Directory.GetFiles(source, "*", System.IO.SearchOption.AllDirectories)
-            System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(target + file.Substring(source.Length)))
-            System.IO.File.Copy(file, target + file.Substring(source.Length), True)
+        For Each file As String In System.IO.Directory.GetFiles(Source, "*", System.IO.SearchOption.AllDirectories)
+            System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(target + file.Substring(Source.Length)))
+            System.IO.File.Copy(file, target + file.Substring(Source.Length), True)
+        Next
+    End Sub
+
+    ' The test type leaves nothing in the site.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If System.IO.Directory.Exists(SECaching.ConfigCaching.ComponentCaching.IndexSavePath + "SiteTest") Then System.IO.Directory.Delete(SECaching.ConfigCaching.ComponentCaching.IndexSavePath + "SiteTest", True)
+        For Each folder As String In New String() {"ParsingType/", "SearchConfig/"}
+            System.IO.File.Delete(Source + folder + "SiteTest.xml")
         Next
     End Sub
 
@@ -27,7 +40,7 @@ Public Class PublicSiteTests
             guids.Add(Guid.NewGuid().ToString())
             table.Rows.Add(guids(guids.Count - 1), "http://127.0.0.1:8081/" + guids(guids.Count - 1), title, title + "的内容", "")
         Next
-        Assert.Empty(New LuceneDAL.DataIndex().Index(table, "Article"))
+        Assert.Empty(New LuceneDAL.DataIndex().Index(table, "SiteTest"))
         Return guids
     End Function
 
@@ -46,17 +59,17 @@ Public Class PublicSiteTests
     <Fact>
     Public Sub S1_SearchShowsHighlightedHitsPagesOnAndSaysWhenNothingIsFound()
         Index(Enumerable.Range(1, 11).Select(Function(i) "北京天气" & i).ToArray())
-        Dim page As String = Open("Default.aspx?Key=" + Uri.EscapeDataString("天气") + "&ParsingType=Article")
+        Dim page As String = Open("Default.aspx?Key=" + Uri.EscapeDataString("天气") + "&ParsingType=SiteTest")
         Assert.Equal(10, Regex.Matches(page, "<a href=""Search_ProductionDetail.aspx").Count)
         Assert.Contains("北京<font color=red>天气</font>", page)
-        Dim page2 As String = Regex.Match(page, "<a href=(Default\.aspx\?Key=%e5%a4%a9%e6%b0%94&ParsingType=Article&PageIndex=2)>").Groups(1).Value
+        Dim page2 As String = Regex.Match(page, "<a href=(Default\.aspx\?Key=%e5%a4%a9%e6%b0%94&ParsingType=SiteTest&PageIndex=2)>").Groups(1).Value
         Assert.Contains("<b>2</b>", Open(page2))
-        Assert.Contains("没有搜索结果", Open("Default.aspx?Key=" + Uri.EscapeDataString("火星") + "&ParsingType=Article"))
+        Assert.Contains("没有搜索结果", Open("Default.aspx?Key=" + Uri.EscapeDataString("火星") + "&ParsingType=SiteTest"))
     End Sub
 
     <Fact>
     Public Sub S2_SnapshotShowsTheHitsStoredFields()
-        Dim page As String = Open("Search_ProductionDetail.aspx?Guid=" + Index("上海快照")(0) + "&ParsingType=Article")
+        Dim page As String = Open("Search_ProductionDetail.aspx?Guid=" + Index("上海快照")(0) + "&ParsingType=SiteTest")
         Assert.Contains("<span id=""lblTitle"">标题:上海快照</span>", page)
         Assert.Contains("<span id=""lblContent""><b>内容</b>:上海快照的内容<br></span>", page)
     End Sub
