@@ -40,7 +40,7 @@ dotnet build SearchEngine.slnx -nologo -v q >/dev/null
 # The web site: fastcgi-mono-server4 (from site/, whose web.config names ../run/config/) behind nginx on 127.0.0.1:8080
 mkdir -p run/nginx-site && ln -sfn ../out site/bin
 if ! up 9080; then
-  (cd site && setsid nohup fastcgi-mono-server4 /applications=/:"$PWD" /socket=tcp:127.0.0.1:9080 > ../run/log/fastcgi-mono.log 2>&1 < /dev/null &)
+  cd site; setsid nohup fastcgi-mono-server4 /applications=/:"$PWD" /socket=tcp:127.0.0.1:9080 > ../run/log/fastcgi-mono.log 2>&1 < /dev/null & cd ..
   wait_port 9080
 else touch site/web.config   # a running site reloads the new build
 fi

@@ -14,11 +14,7 @@ Public Class PublicSiteTests
         For Each folder As String In New String() {"ParsingType/", "SearchConfig/"}
             System.IO.File.Copy(Source + folder + "Article.xml", Source + folder + "SiteTest.xml", True)
         Next
-        Dim target As String = System.Configuration.ConfigurationManager.AppSettings("ConfigPath")
-        For Each file As String In System.IO.Directory.GetFiles(Source, "*", System.IO.SearchOption.AllDirectories)
-            System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(target + file.Substring(Source.Length)))
-            System.IO.File.Copy(file, target + file.Substring(Source.Length), True)
-        Next
+        WebHelperTests.PrepareConfig()
     End Sub
 
     ' The test type leaves nothing in the site.

@@ -1,10 +1,10 @@
 Imports Xunit
 
 Public Class WebHelperTests
-    ' Fills ConfigPath of App.config (a temp folder) from the shipped config/ folder.
-    Private Shared Function PrepareConfig() As String
+    ' Fills ConfigPath of App.config (a temp folder) from the site's config folder (run/config, made by start.sh).
+    Friend Shared Function PrepareConfig() As String
         Dim target As String = System.Configuration.ConfigurationManager.AppSettings("ConfigPath")
-        Dim source As String = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../config/")
+        Dim source As String = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../run/config/")
         For Each file As String In System.IO.Directory.GetFiles(source, "*", System.IO.SearchOption.AllDirectories)
             Dim copy As String = target + file.Substring(source.Length)
             System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(copy))
