@@ -6,6 +6,11 @@ Public Class ParsingSetupTests
     Private Shared ReadOnly Config As String = AdminTests.DomainConfig + "../"
     Private Const Sample As String = "http://127.0.0.1:8081/news/beijing.html"
 
+    ' SqlHelper reads its connection from the tests' ConfigPath.
+    Public Sub New()
+        WebHelperTests.PrepareConfig()
+    End Sub
+
     Private Function Saved(ByVal file As String) As String
         Return If(System.IO.File.Exists(Config + file), System.IO.File.ReadAllText(Config + file), "")
     End Function
