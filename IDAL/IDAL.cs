@@ -125,11 +125,12 @@ namespace IDAL
     }
 
     /// <summary>
-    /// 分类读取, SECaching的分类缓冲使用
+    /// 分类读写, SECaching的分类缓冲使用
     /// </summary>
     public interface ICatalog
     {
         List<CatalogBase> Reader(string CatalogName);
+        bool Write(List<CatalogBase> Catalogs, string CatalogName);
     }
 }
 
