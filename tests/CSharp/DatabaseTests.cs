@@ -11,9 +11,9 @@ using Xunit;
 /// </summary>
 public class DatabaseTests
 {
-    readonly BLL.Domain domain = new BLL.Domain();
+    readonly BLL.Domain domain;
 
-    public DatabaseTests() { TestConfig.Prepare(); }
+    public DatabaseTests() { TestConfig.Prepare(); domain = new BLL.Domain(); }
 
     static string Unique(string job) { return job + "-" + Guid.NewGuid().ToString("N").Substring(0, 8) + ".test"; }
 
