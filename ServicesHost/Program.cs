@@ -28,7 +28,8 @@ namespace ServicesHost
                 Every((int)ComponentCaching.AnalyseTimer, analysis.ThreadStatusTest),
                 Every(ComponentCaching.IndexTimer, index.ManageMain),
                 Every(ComponentCaching.AutoMatchTimer, autoMatch.ManageMain) };
-            new Thread(delegate() { UnixSignal.WaitAny(new UnixSignal[] { new UnixSignal(Signum.SIGINT), new UnixSignal(Signum.SIGTERM) }); stop.Set(); }) { IsBackground = true }.Start();
+            UnixSignal[] signals = { new UnixSignal(Signum.SIGINT), new UnixSignal(Signum.SIGTERM) };
+            new Thread(delegate() { UnixSignal.WaitAny(signals); stop.Set(); }) { IsBackground = true }.Start();
             if (!Console.IsInputRedirected)
                 new Thread(delegate() { while (Console.ReadLine() != null) { } stop.Set(); }) { IsBackground = true }.Start();
             Console.WriteLine("services started");

@@ -40,11 +40,8 @@ namespace Lucene.Net.Analysis
 
 namespace Lucene.Net.Analysis.Standard
 {
-    /// <summary>The callers import this namespace; the analyzer splits and lower-cases as 4.8's StandardAnalyzer.</summary>
-    public class StandardAnalyzer : Analyzer
-    {
-        public StandardAnalyzer() { Inner = new L48::Lucene.Net.Analysis.Standard.StandardAnalyzer(LuceneVersion.LUCENE_48); }
-    }
+    /// <summary>DataSearch.cs imports this namespace and uses none of its types; a C# using needs one type in it.</summary>
+    internal static class NamespaceImported { }
 }
 
 namespace Lucene.Net.Documents
@@ -89,14 +86,8 @@ namespace Lucene.Net.Store
         internal const string Marker = "segments";
         internal string Path;
         private FSDirectory(string path) { Path = path; Inner = LStore.FSDirectory.Open(path); }
-        public static FSDirectory GetDirectory(string path, bool create)
-        {
-            if (create && System.IO.Directory.Exists(path))
-            {
-                foreach (string file in System.IO.Directory.GetFiles(path)) { File.Delete(file); }
-            }
-            return new FSDirectory(path);
-        }
+        /// <summary>The callers only open (create is false); IndexWriter's create flag makes a new index.</summary>
+        public static FSDirectory GetDirectory(string path, bool create) { return new FSDirectory(path); }
     }
     public class RAMDirectory : Directory
     {

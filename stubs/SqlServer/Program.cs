@@ -1,7 +1,7 @@
 // Stands in for SQL Server (which can't be had here): listens on 127.0.0.1 and speaks the part of TDS that
 // System.Data.SqlClient uses, handing every batch and procedure call on to MariaDB.
 // Settings: appsettings.json beside the program ("Port", "MariaDb" = a MySqlConnector connection string without
-// a database), each overridable on the command line as --Port=N / --MariaDb=...
+// a database).
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
@@ -19,11 +19,6 @@ namespace SqlServer
             if (File.Exists(file))
                 foreach (var p in JsonDocument.Parse(File.ReadAllText(file)).RootElement.EnumerateObject())
                     settings[p.Name] = p.Value.ToString();
-            foreach (string a in args)
-            {
-                int eq = a.IndexOf('=');
-                if (a.StartsWith("--") && eq > 2) settings[a.Substring(2, eq - 2)] = a.Substring(eq + 1);
-            }
             var listener = new TcpListener(IPAddress.Loopback, int.Parse(settings["Port"]));
             listener.Start();
             Console.WriteLine("SQL Server stand-in listening on 127.0.0.1:" + settings["Port"]);

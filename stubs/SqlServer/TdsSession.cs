@@ -179,7 +179,7 @@ namespace SqlServer
                 for (int i = 0; i < names.Count; i++)
                     cmd.Parameters.AddWithValue("@p" + i, ps.FirstOrDefault(p => string.Equals(p.Key, names[i], StringComparison.OrdinalIgnoreCase)).Value ?? DBNull.Value);
                 return cmd;
-            }, true, 0, true);
+            }, true, 0xC5);
         }
 
         // SQL text (a batch, or sp_executesql's statement with its parameters)
@@ -193,11 +193,11 @@ namespace SqlServer
                 var cmd = new MySqlCommand(text, db);
                 foreach (var p in ps) cmd.Parameters.AddWithValue("@" + p.Key, p.Value);
                 return cmd;
-            }, inProc, cmdType, false);
+            }, inProc, cmdType);
         }
 
-        // result sets, then the row count of a DML statement (a procedure that ran counts at least 1), RETURNSTATUS 0 for an RPC
-        void Run(Func<MySqlCommand> make, bool inProc, ushort cmdType, bool procedure)
+        // result sets, then the row count of a DML statement or of a procedure (MariaDB sums its statements'), RETURNSTATUS 0 for an RPC
+        void Run(Func<MySqlCommand> make, bool inProc, ushort cmdType)
         {
             try
             {
@@ -213,8 +213,7 @@ namespace SqlServer
                         affected = rd.RecordsAffected;
                     }
                 }
-                if (procedure) DoneToken(DoneInProc, DoneMore | DoneCount, 0xC5, Math.Max(affected, 1));
-                else if (cmdType != 0) DoneToken(inProc ? DoneInProc : Done, (ushort)(DoneCount | (inProc ? DoneMore : 0)), cmdType, Math.Max(affected, 0));
+                if (cmdType != 0) DoneToken(inProc ? DoneInProc : Done, (ushort)(DoneCount | (inProc ? DoneMore : 0)), cmdType, Math.Max(affected, 0));
                 if (inProc)
                 {
                     w.Write((byte)0x79);
@@ -317,17 +316,15 @@ namespace SqlServer
                 case 0x3B: return r.ReadSingle();
                 case 0x3E: return r.ReadDouble();
                 case 0x3D: return Base1900.AddDays(r.ReadInt32()).AddTicks((long)Math.Round(r.ReadUInt32() * (double)TimeSpan.TicksPerSecond / 300));
-                case 0x26: case 0x68: case 0x6D: case 0x6F: case 0x6E: case 0x24:
+                case 0x26: case 0x68: case 0x6D: case 0x6F:
                     {
                         r.ReadByte();
                         byte[] b = r.ReadBytes(r.ReadByte());
                         if (b.Length == 0) return DBNull.Value;
                         if (t == 0x68) return b[0] != 0;
-                        if (t == 0x24) return new Guid(b).ToString();
                         if (t == 0x6D) return b.Length == 4 ? BitConverter.ToSingle(b) : BitConverter.ToDouble(b);
                         if (t == 0x6F && b.Length == 8) return Base1900.AddDays(BitConverter.ToInt32(b)).AddTicks((long)Math.Round(BitConverter.ToUInt32(b, 4) * (double)TimeSpan.TicksPerSecond / 300));
                         if (t == 0x6F) return Base1900.AddDays(BitConverter.ToUInt16(b)).AddMinutes(BitConverter.ToUInt16(b, 2));
-                        if (t == 0x6E) return (b.Length == 4 ? BitConverter.ToInt32(b) : (long)BitConverter.ToInt32(b) << 32 | BitConverter.ToUInt32(b, 4)) / 10000m;
                         return b.Length == 1 ? b[0] : b.Length == 2 ? BitConverter.ToInt16(b) : b.Length == 4 ? BitConverter.ToInt32(b) : (object)BitConverter.ToInt64(b);
                     }
                 case 0x6A: case 0x6C:

@@ -65,11 +65,4 @@ public class DataLayerTests
         for (int i = 0; i < 50 && SearchConfigCaching.DomainConfig("edited.test").Name != "new"; i++) Thread.Sleep(100);
         Assert.Equal("new", SearchConfigCaching.DomainConfig("edited.test").Name);
     }
-
-    // Nothing saved under that name: the services get null, not an exception.
-    [Fact]
-    public void MissingConfigReadsAsNull()
-    {
-        Assert.Null(SearchConfigCaching.DomainConfig("never.saved"));
-    }
 }

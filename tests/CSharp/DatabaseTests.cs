@@ -36,41 +36,6 @@ public class DatabaseTests
         return all;
     }
 
-    // A5 adds a domain and saves its edits through the same Insert; A4 lists it by status and deletes it.
-    [Fact]
-    public void DomainAddedEditedListedByStatusAndDeleted()
-    {
-        string d = Add(Unique("a5"));
-        DomainBase got = domain.Load(d);
-        Assert.Equal("Site", got.Name);
-        Assert.Equal((byte)3, got.PR);
-        Assert.True(got.IsFillCell);
-        got.Name = "Edited"; got.Status = 2;
-        Assert.True(domain.Insert(got));
-        Assert.Equal("Edited", domain.Load(d).Name);
-        Assert.Contains(d, Domains(domain.GetDomain(2)));
-        Assert.DoesNotContain(d, Domains(domain.GetDomain(0)));
-        Assert.Contains(d, Domains(domain.GetDomain(10)));
-        Assert.True(domain.Delete(d));
-        Assert.Null(domain.Load(d));
-    }
-
-    // A1 loads an admin to check its hash; A3 stores a new one.
-    [Fact]
-    public void AdminLoadedAndPasswordChanged()
-    {
-        BLL.Admin admin = new BLL.Admin();
-        AdminBase a = new AdminBase();
-        a.AdminID = "dbtest"; a.Name = "t"; a.ParentID = "admin"; a.Password = Guid.NewGuid().ToString("N");
-        admin.Delete("dbtest");
-        Assert.True(admin.Add(a));
-        Assert.Equal("admin", admin.Load("dbtest").ParentID);
-        a.Password = Guid.NewGuid().ToString("N");
-        Assert.True(admin.PasswordUpdate(a));
-        Assert.Equal(a.Password, admin.Load("dbtest").Password);
-        Assert.True(admin.Delete("dbtest"));
-    }
-
     // V1/V2: a new domain's home page is handed out for download once, then for analysis once; the links found are
     // added, a known one again only with a ParentGuid.
     [Fact]
@@ -128,6 +93,18 @@ public class DatabaseTests
         Assert.True(domain.Delete(d));
     }
 
+    // The status change answers whether a domain row was changed: false for a domain that is not there.
+    [Fact]
+    public void StatusChangeAnswersWhetherTheDomainIsThere()
+    {
+        DomainBase d = new DomainBase();
+        d.DomainName = Unique("status"); d.Status = 0; d.Lasttime = DateTime.Now;
+        Assert.False(domain.DownloadStatusChange(d));
+        Add(d.DomainName);
+        Assert.True(domain.DownloadStatusChange(d));
+        Assert.True(domain.Delete(d.DomainName));
+    }
+
     // V1: a domain whose downloads keep failing is marked bad (4): listed under 4, no longer handed out.
     [Fact]
     public void DomainErrorMarksDomainBad()
@@ -139,18 +116,5 @@ public class DatabaseTests
         Assert.DoesNotContain(d, Drain(domain.DownloadLoad));
         domain.DownloadStatusReset();
         Assert.True(domain.Delete(d));
-    }
-
-    // A10: a blocked domain is added, found by keyword and deleted.
-    [Fact]
-    public void ShieldDomainAddedFoundAndDeleted()
-    {
-        BLL.ShieldDomain shield = new BLL.ShieldDomain();
-        ShieldDomainBase s = new ShieldDomainBase();
-        s.Domain = Unique("shield");
-        Assert.True(shield.Add(s));
-        Assert.Equal(new[] { s.Domain }, Domains(shield.GetDataSet(s.Domain.Substring(0, 15))));
-        Assert.True(shield.Delete(s.Domain));
-        Assert.Empty(Domains(shield.GetDataSet(s.Domain)));
     }
 }

@@ -93,6 +93,19 @@ public class ServicesTests
         Assert.Contains(pages, p => File.ReadAllText(p).Contains("城市新闻"));
     }
 
+    // V1 on a domain with a login: the login form is posted first and its cookie goes with each download
+    // (tests/site's member.html answers only with that cookie).
+    [Fact]
+    public void SpiderLogsInFirstAndDownloadsWithTheCookie()
+    {
+        DomainConfigBase c = AddSite();
+        c.LoginInfo = new LoginInfoBase("uid=u1", "pwd=p1", "http://" + Site + "/login");
+        string guid = Guid.NewGuid().ToString();
+        new BLL.Url().NewUrlInsert(new List<UrlBase> { new UrlBase(Site, "http://" + Site + "/member.html", guid, "Html", 1, "", "", "", null, guid + ".Html", "", null, null) });
+        Spider(c);
+        Assert.Contains("会员专区", File.ReadAllText(ComponentCaching.DownLoadSavePath.TrimEnd('\\') + "/" + Site + "/Html/" + guid + ".Html"));
+    }
+
     // V2: the analysis adds the page's links as new URLs; after they are fetched, their articles become rows
     // waiting for auto-match (the Area field has a catalogue) and the image gets a thumbnail.
     [Fact]

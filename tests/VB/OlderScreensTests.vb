@@ -36,6 +36,10 @@ Partial Public Class AdminTests
     <Fact>
     Public Sub OlderScreensOpenWithHeadLeftMenuAndFoot()
         LogIn("admin888")
+        ' the admin Default.aspx writes the IsDebug setting ahead of its page
+        Open("Default.aspx")
+        Assert.StartsWith("0", page)
+        Assert.Contains("<title>调试</title>", page)
         For Each p As String In New String() {"DomainLog.aspx", "DomainUrl.aspx?Domain=a11.test"}
             Open(p)
             Assert.Contains("修改密码</a> |", page)

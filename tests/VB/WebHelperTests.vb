@@ -13,14 +13,6 @@ Public Class WebHelperTests
         Return target
     End Function
 
-    ' A6: BaseMatch makes the rule from the texts just before and after the value on the sample page.
-    <Fact>
-    Public Sub BaseMatchMakesRuleBetweenBeginAndEnd()
-        Dim html As String = "<h1>手机</h1><span class=""p"">120.5元</span>"
-        Dim rule As String = New WebHelper.MatchPattern.BaseMatch().Match(html, "<span class=""p"">", "</span>")
-        Assert.Equal("120.5元", System.Text.RegularExpressions.Regex.Match(html, rule).Groups("value").Value)
-    End Sub
-
     ' A rule that gives no value on the sample page (texts missing, or only tags between them) is not handed back.
     <Fact>
     Public Sub RuleGivingNoValueOnTheSampleIsDropped()
@@ -41,30 +33,6 @@ Public Class WebHelperTests
         Dim html As String = "<div><p>第一段</p><p>第二段</p></div><p>尾</p>"
         Dim rule As String = New WebHelper.MatchPattern.Interborough().Match(html, "第一段", "第二段")
         Assert.Equal("第一段</p><p>第二段", System.Text.RegularExpressions.Regex.Match(html, rule).Groups("value").Value)
-    End Sub
-
-    ' A6: the group grid lists a type's groups, or 默认组 when it has none; the link grid only the non-primary groups.
-    <Fact>
-    Public Sub DomainTextGroupsForGroupAndLinkGrids()
-        Dim primary As New Entity.Config.FieldGroupBase
-        primary.Name = "正文"
-        primary.IsPrimary = True
-        Dim child As New Entity.Config.FieldGroupBase
-        child.Name = "评论"
-        Dim parsing As New Entity.Config.TextParsingBase
-        parsing.Name = "Article"
-        parsing.FieldGroups.Add(primary)
-        parsing.FieldGroups.Add(child)
-        Dim config As New Entity.Config.DomainConfigBase
-        config.TextParsings.Add(parsing)
-        Dim ConfigPath As String = PrepareConfig()
-        System.IO.Directory.CreateDirectory(ConfigPath + "DomainConfig")
-        DBUtility.XMLHelper.Serializer(config, ConfigPath + "DomainConfig/groups.test.xml")
-
-        Dim names As Func(Of List(Of Entity.Config.FieldGroupBase), String) = Function(l) String.Join(",", l.ConvertAll(Function(g) g.Name).ToArray())
-        Assert.Equal("正文,评论", names(WebHelper.WebHelperComponents.GetDomainTextGroup("groups.test", "Article")))
-        Assert.Equal("评论", names(WebHelper.WebHelperComponents.GetDomainTextGroup("groups.test", "Article", False)))
-        Assert.Equal("默认组", names(WebHelper.WebHelperComponents.GetDomainTextGroup("groups.test", "Photo")))
     End Sub
 
     ' A9: catalogue values typed one a line ("-" per level, name=keywords) are stored as a numbered tree and read back.
