@@ -24,6 +24,8 @@ namespace SqlServer
         MySqlConnection db;
         int packetSize = 4096;
         BinaryWriter w;
+        // each procedure's parameter names in order, read from information_schema once per connection
+        readonly Dictionary<string, List<string>> parameterNames = new Dictionary<string, List<string>>();
 
         public TdsSession(TcpClient client, string mariaDb)
         {
@@ -168,12 +170,16 @@ namespace SqlServer
         {
             Run(() =>
             {
-                var names = new List<string>();
-                using (var q = new MySqlCommand("select parameter_name from information_schema.parameters where specific_schema=database() and specific_name=@n and routine_type='PROCEDURE' order by ordinal_position", db))
+                if (!parameterNames.TryGetValue(name, out var names))
                 {
-                    q.Parameters.AddWithValue("@n", name);
-                    using (var rd = q.ExecuteReader())
-                        while (rd.Read()) names.Add(rd.GetString(0));
+                    names = new List<string>();
+                    using (var q = new MySqlCommand("select parameter_name from information_schema.parameters where specific_schema=database() and specific_name=@n and routine_type='PROCEDURE' order by ordinal_position", db))
+                    {
+                        q.Parameters.AddWithValue("@n", name);
+                        using (var rd = q.ExecuteReader())
+                            while (rd.Read()) names.Add(rd.GetString(0));
+                    }
+                    parameterNames[name] = names;
                 }
                 var cmd = new MySqlCommand("CALL `" + name + "`(" + string.Join(",", names.Select((_, i) => "@p" + i)) + ")", db);
                 for (int i = 0; i < names.Count; i++)
