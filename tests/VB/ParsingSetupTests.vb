@@ -15,6 +15,14 @@ Public Class ParsingSetupTests
         Return If(System.IO.File.Exists(Config + file), System.IO.File.ReadAllText(Config + file), "")
     End Function
 
+    ' A4's delete of a stopped (status 2) domain, and its config file
+    Private Sub RemoveDomain(ByVal domain As String)
+        site.Open("DomainList.aspx")
+        site.Post("__EVENTTARGET", "cmdStatus2")
+        site.DeleteDomain(domain)
+        System.IO.File.Delete(Config + "DomainConfig/" + domain + ".xml")
+    End Sub
+
     ' A6: one rule from the value alone (Title), one from begin/end (Area), one across tags (Content, mode 区间);
     ' the test puts each value in the end box; save writes them; the type is then deleted from the domain.
     <Fact>
@@ -37,10 +45,7 @@ Public Class ParsingSetupTests
             site.Post("__EVENTTARGET", "GridView1", "__EVENTARGUMENT", "Delete$0")
             Assert.DoesNotContain("<Name>Article</Name>", Saved("DomainConfig/a6.test.xml"))
         Finally
-            site.Open("DomainList.aspx")
-            site.Post("__EVENTTARGET", "cmdStatus2")
-            site.DeleteDomain("a6.test")
-            System.IO.File.Delete(Config + "DomainConfig/a6.test.xml")
+            RemoveDomain("a6.test")
         End Try
     End Sub
 
@@ -69,10 +74,7 @@ Public Class ParsingSetupTests
             site.Post("__EVENTTARGET", "gdvGroup", "__EVENTARGUMENT", "Delete$1")
             Assert.DoesNotContain("<string>reply</string>", Saved("DomainConfig/a6g.test.xml"))
         Finally
-            site.Open("DomainList.aspx")
-            site.Post("__EVENTTARGET", "cmdStatus2")
-            site.DeleteDomain("a6g.test")
-            System.IO.File.Delete(Config + "DomainConfig/a6g.test.xml")
+            RemoveDomain("a6g.test")
         End Try
     End Sub
 
@@ -115,10 +117,7 @@ Public Class ParsingSetupTests
             Assert.Contains("<input type=""text"" name=""gdvField$ctl02$txtEnd""", site.page)
         Finally
             listener.Close()
-            site.Open("DomainList.aspx")
-            site.Post("__EVENTTARGET", "cmdStatus2")
-            site.DeleteDomain("a6l.test")
-            System.IO.File.Delete(Config + "DomainConfig/a6l.test.xml")
+            RemoveDomain("a6l.test")
         End Try
     End Sub
 
