@@ -109,10 +109,10 @@ namespace AnalysisManage
                         urlBase.Type = (byte)URLStatus.Worth;//改变url状态为"文件不存在"
                         continue;
                     }
-                    // GetAnalyzer returns null for an unconfigured type; the exception then goes
-                    // to the outer catch and ends the whole batch.
+                    // GetAnalyzer returns null for an unconfigured type; that URL is skipped and the
+                    // batch goes on.
                     ia = AnalyseFactory.GetAnalyzer(urlBase.FileType);
-                    if (ia.Analyzing(urlBase, _DomainConfigBase))
+                    if (ia != null && ia.Analyzing(urlBase, _DomainConfigBase))
                     {
                         // The source file is deleted only when analysis succeeded and deletion is
                         // enabled.

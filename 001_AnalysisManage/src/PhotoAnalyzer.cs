@@ -42,8 +42,7 @@ namespace AnalysisManage
                     return false;
                 }
                 FileInfo SoureseoInfo = new FileInfo(Soureseo);
-                // Files under 10000 bytes are marked TooSmall only when they have no parent GUID;
-                // processing still continues and only the return value becomes false.
+                // Files under 10000 bytes are marked TooSmall only when they have no parent GUID.
                 if (SoureseoInfo.Length < 10000 && string.IsNullOrEmpty(urlBase.ParentGuid))
                 {
                     urlBase.Type = (byte)URLStatus.TooSmall;
@@ -64,6 +63,11 @@ namespace AnalysisManage
                 // The image is disposed before the copy and any later delete, because the loaded
                 // image keeps its file open.
                 SoureseoImage.Dispose();
+                // An image rejected above keeps its TooSmall or Fail status and is not stored.
+                if (!Result)
+                {
+                    return Result;
+                }
                 row = ParsingResultCache.GetRow("Photo");
                 row["SourceUrl"] = urlBase.ParentUrl;
                 row["Guid"] = urlBase.Guid;
@@ -79,14 +83,12 @@ namespace AnalysisManage
                     row["Title"] = urlBase.Title;
                 }
                 Disk.CreateDirectory(ComponentCaching.PhotoTargetPath +"Original\\" + urlBase.SavePath);
-                System.IO.File.Copy(ComponentCaching.DownLoadSavePath + "\\" + DomainConfig.Domain + "\\" + urlBase.FileType + "\\" + urlBase.SavePath, ComponentCaching.PhotoTargetPath + "Original\\" + urlBase.SavePath);
+                System.IO.File.Copy(ComponentCaching.DownLoadSavePath + "\\" + DomainConfig.Domain + "\\" + urlBase.FileType + "\\" + urlBase.SavePath, ComponentCaching.PhotoTargetPath + "Original\\" + urlBase.SavePath, true);
                 row["SavePath"] = urlBase.SavePath;
                 Disk.CreateDirectory(ComponentCaching.PhotoTargetPath + "Small\\" + urlBase.SavePath);
                 Photo.CreateScaleThumbnailImage(ComponentCaching.PhotoTargetPath + "Original\\" + urlBase.SavePath, ComponentCaching.PhotoTargetPath + "Small\\" + urlBase.SavePath, (int)ComponentCaching.ThumbnailSize);
                 row["Status"] = 0;
                 ParsingResultCache.ResultAdd(row, "Photo");
-                // Success is set even when a size check failed; the return value alone carries
-                // that failure.
                 urlBase.Type = (byte)URLStatus.Success;
                 if (ComponentCaching.IsDeleteFile)
                 {

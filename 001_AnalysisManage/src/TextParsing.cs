@@ -174,7 +174,7 @@ namespace AnalysisManage
                                     string SavePath = CreatePath();
                                     // The file name is the page GUID plus the link's extension,
                                     // under a folder built from the current time.
-                                    SavePath += _UrlBase.Guid + System.IO.Path.GetExtension(objColumn);
+                                    SavePath += "\\" + _UrlBase.Guid + System.IO.Path.GetExtension(objColumn);
                                     UrlBase URL = new UrlBase(_UrlBase.Domain, objColumn, System.Guid.NewGuid().ToString(), FilePathInfo[1], 1, "", _UrlBase.Url, _UrlBase.Title, _UrlBase.UrlID, SavePath, _UrlBase.Title, _UrlBase.Guid, textParsingBase.Name);
                                     UrlPoolCacheing.UrlAdd(_UrlBase.Domain, URL);
                                     row[textfileField.Field.Name] = SavePath;

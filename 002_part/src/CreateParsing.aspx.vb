@@ -42,9 +42,9 @@ Partial Class SearchEngineAdmin_CreateParsing
             Case "int"
                 field.CSType = "System.Int64"
             Case "float"
-                field.CSType = " System.Double"
+                field.CSType = "System.Double"
             Case "money"
-                field.CSType = " System.Double"
+                field.CSType = "System.Double"
             Case Else
                 field.CSType = "System.String"
         End Select
@@ -180,6 +180,7 @@ Partial Class SearchEngineAdmin_CreateParsing
             Exit Sub
         End If
         Dim li As ListItem
+        ddlUrlParsing.Items.Clear()
         For Each assembly As Entity.AssemblyConfig.AssemblyItemBase In urlAssembly.Assemblys
             li = New ListItem
             li.Text = assembly.Name
@@ -259,6 +260,7 @@ Partial Class SearchEngineAdmin_CreateParsing
                 If f.IsFilePath.Split(":"c)(0) = "1" Then
                     ddlUrlParsing.SelectedItem.Selected = False
                     cbIsFilePath.Checked = True
+                    ddlUrlParsing.Enabled = True
                     bindUrlParsing()
                     ddlUrlParsing.Items.FindByText(f.IsFilePath.Split(":"c)(1)).Selected = True
                 End If

@@ -95,6 +95,8 @@ Public Class SearchAdmin_DomainAdd
                         Else
                             Me.ddlIsFilter.Items.FindByValue("0").Selected = True
                         End If
+                        ' The default tick on Html is cleared, so only the saved modules are ticked.
+                        Me.cblUrlParsing.ClearSelection()
                         For Each UrlParsingBase As Entity.Config.UrlParsingBase In config.UrlParsings
                             ' Modules are matched by display name, so each saved name must exist
                             ' among the items bound in UrlBind.
@@ -134,9 +136,15 @@ Public Class SearchAdmin_DomainAdd
         domainBase.DomainName = Me.txtDomain.Text
         domainBase.Name = Me.txtName.Text
         domainBase.ParentDomain = Me.txtParentDomain.Text
-        ' Throws on empty, non-numeric, or out-of-range text (outside -32768..32767).
-        domainBase.Periods = Convert.ToInt16(Me.txtPeriods.Text)
-        domainBase.PR = Convert.ToInt16(Me.txtPR.Text)
+        ' Empty, non-numeric or out-of-range text (outside -32768..32767, PR outside 0..255) gives the
+        ' page's alert and nothing is saved.
+        Dim periods As Short, pr As Byte
+        If Not Short.TryParse(Me.txtPeriods.Text, periods) OrElse Not Byte.TryParse(Me.txtPR.Text, pr) Then
+            CShared.OutAlert("周期和PR必须是数字")
+            Exit Sub
+        End If
+        domainBase.Periods = periods
+        domainBase.PR = pr
         If (Me.ddlStatus.SelectedValue = "0") Then
             domainBase.Status = 0
         Else
@@ -177,11 +185,9 @@ Public Class SearchAdmin_DomainAdd
                     listDomainFilters.Add(domainFilters.Trim())
                 End If
             Next
-            ' With no filters entered, DomainFilters and IsFilter keep their earlier values.
-            If listDomainFilters.Count > 0 Then
-                config.DomainFilters = listDomainFilters.ToArray()
-                config.IsFilter = Me.ddlIsFilter.SelectedValue
-            End If
+            ' The filters and the filter flag are those on the page, so removing all lines clears them.
+            config.DomainFilters = listDomainFilters.ToArray()
+            config.IsFilter = Me.ddlIsFilter.SelectedValue
             Dim bllDomainConfig As BLL.DomainConfig = New BLL.DomainConfig()
             bllDomainConfig.Write(config, Me.txtDomain.Text.Trim())
             ' The button text set in Page_Load marks edit mode. Edits go back to the list, and new

@@ -8,7 +8,7 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If (Not Page.IsPostBack AndAlso Not Request.QueryString("Domain") = "") Then
-            lblDomain.Text = Request.QueryString("Domain")
+            lblDomain.Text = Server.HtmlEncode(Request.QueryString("Domain"))
             bindTextParsing()
             rblParsingType.DataSource = WebHelper.WebHelperComponents.ReadParsingType()
             rblParsingType.DataBind()
@@ -70,7 +70,7 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
             Dim fld As FieldGroupBase
 
             If cmdGroupAdd.Text = "修改组" Then
-                name = txtGroupName.Text
+                name = ViewState("group")
                 fld = textParsing.FieldGroups.Find(AddressOf GroupExists)
                 If fld IsNot Nothing Then
                     fld.Name = txtGroupName.Text
@@ -179,6 +179,7 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
                 Dim Group As Entity.Config.FieldGroupBase = ParsingType.FieldGroups.Find(AddressOf GroupExists)
                 If Group IsNot Nothing Then
                     txtGroupName.Text = Group.Name
+                    ViewState("group") = Group.Name
                     If Group.UrlFilter IsNot Nothing Then
                         For Each strUrlFilter As String In Group.UrlFilter
                             If txtUrlFilter.Text = String.Empty Then

@@ -6,7 +6,7 @@ Partial Class AdAdmin_PasswordUpdate
     Inherits System.Web.UI.Page
 
     Protected Sub cmdAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
-
+        If Not Page.IsValid Then Exit Sub
         Dim bllAdmin As New BLL.Admin()
         Dim Entity As New Entity.AdminBase()
         Entity.AdminID = CStr(Session("AdminID"))

@@ -88,8 +88,8 @@ namespace Components
         public static bool CreateThumbnailImage(string SourcePath, string SavePath, int ThumbnailWidth, int ThumbnailHeight, short CutType)
         {
             string extension;
-            Image srcImage;
-            Image desImage;
+            Image srcImage = null;
+            Image desImage = null;
             ImageCodecInfo imageFormat;
             int rectx = 0;
             int recty = 0;
@@ -206,7 +206,9 @@ namespace Components
                     Rectangle rectImage = new Rectangle(rectx, recty, ThumbnailWidth, ThumbnailHeight);
                     System.Drawing.Imaging.PixelFormat format = desImage.PixelFormat;
                     //从源图像中拷贝出指定大小的图片
-                    Bitmap Cutimg = new Bitmap(desImage).Clone(rectImage, format);
+                    Bitmap Copyimg = new Bitmap(desImage);
+                    Bitmap Cutimg = Copyimg.Clone(rectImage, format);
+                    Copyimg.Dispose();
                     //保存图片
                     Cutimg.Save(SavePath, imageFormat, jpgParams);
                     Cutimg.Dispose(); Cutimg = null;
@@ -233,9 +235,11 @@ namespace Components
             finally
             {
                 // This runs on every exit, including the early return for an unsupported
-                // extension.
+                // extension; the images are released so the source file is not held open.
                 jpgParams.Dispose();
                 jpgParams = null;
+                if (desImage != null) desImage.Dispose();
+                if (srcImage != null) srcImage.Dispose();
             }
         }
 
@@ -277,8 +281,8 @@ namespace Components
         public static bool CreateScaleThumbnailImage(string SourcePath, string SavePath, int ThumbnailSize)
         {
             String extension;
-            Image srcImage;
-            Image desImage;
+            Image srcImage = null;
+            Image desImage = null;
             ImageCodecInfo imageFormat;
 
             #region 添加品质控制
@@ -350,6 +354,8 @@ namespace Components
             {
                 jpgParams.Dispose();
                 jpgParams = null;
+                if (desImage != null) desImage.Dispose();
+                if (srcImage != null) srcImage.Dispose();
             }
         }
         #endregion
@@ -503,12 +509,13 @@ namespace Components
             // Deserialization is limited to the types DictionaryBinder allows. Any other type in
             // the file stops it with a SerializationException.
             formatter.Binder = new DictionaryBinder();
-            System.IO.Stream STRead = new System.IO.FileStream(ByteFileLogName,
-            System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read);
-            // The root object must be a Dictionary<string,string>. Anything else fails either in
-            // the binder or at this cast.
-            objType = (Dictionary<string, string>)formatter.Deserialize(STRead);
-            STRead.Close();
+            using (System.IO.Stream STRead = new System.IO.FileStream(ByteFileLogName,
+            System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read))
+            {
+                // The root object must be a Dictionary<string,string>. Anything else fails either in
+                // the binder or at this cast.
+                objType = (Dictionary<string, string>)formatter.Deserialize(STRead);
+            }
         }
 
         /// <summary>
@@ -517,10 +524,11 @@ namespace Components
         public static void SaveFileLogToByte(string ByteFileLogName, object objType)
         {
             // FileMode.Create replaces any existing file of this name.
-            FileStream fs = new FileStream(ByteFileLogName, FileMode.Create);
-            System.Runtime.Serialization.Formatters.Binary.BinaryFormatter bf = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter();
-            bf.Serialize(fs, objType);
-            fs.Close();
+            using (FileStream fs = new FileStream(ByteFileLogName, FileMode.Create))
+            {
+                System.Runtime.Serialization.Formatters.Binary.BinaryFormatter bf = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter();
+                bf.Serialize(fs, objType);
+            }
         }
 
         /// <summary>

@@ -9,18 +9,25 @@ namespace Components
     {
         public static void GetPath(string strParentUrl, ref string strNewURL, ref string strDomain)
         {
-            // Links with "#" or "@", or a missing parent, become "" and strDomain keeps its old
-            // value.
+            // Links with "#" or "@", a missing parent, or an address that cannot be resolved
+            // become "" and strDomain keeps its old value.
             if (strNewURL.IndexOf("#") >= 0 || strNewURL.IndexOf("@") >= 0 || string.IsNullOrEmpty(strParentUrl))
             {
                 strNewURL = "";
                 return;
             }
 
-            Uri uriParent = new Uri(strParentUrl);
-            Uri uri = new Uri(uriParent, strNewURL);
-            strNewURL = uri.ToString();
-            strDomain = uri.Host;
+            try
+            {
+                Uri uriParent = new Uri(strParentUrl);
+                Uri uri = new Uri(uriParent, strNewURL);
+                strNewURL = uri.ToString();
+                strDomain = uri.Host;
+            }
+            catch (UriFormatException)
+            {
+                strNewURL = "";
+            }
         }
     }
 }

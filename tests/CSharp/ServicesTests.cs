@@ -119,6 +119,21 @@ public class ServicesTests
         Assert.NotEmpty(Directory.GetFiles(ComponentCaching.PhotoTargetPath + "Small/images", "*.jpg"));
     }
 
+    // V2: an image under the size minimum without a parent page is marked failed and is not stored.
+    [Fact]
+    public void PhotoBelowMinimumIsNotStored()
+    {
+        DomainConfigBase c = new DomainConfigBase();
+        c.Domain = "small.test";
+        string name = Guid.NewGuid().ToString("N") + ".jpg";
+        Directory.CreateDirectory(ComponentCaching.DownLoadSavePath.TrimEnd('\\') + "/small.test/Photo");
+        using (System.Drawing.Bitmap b = new System.Drawing.Bitmap(20, 20)) b.Save(ComponentCaching.DownLoadSavePath.TrimEnd('\\') + "/small.test/Photo/" + name, System.Drawing.Imaging.ImageFormat.Jpeg);
+        UrlBase u = new UrlBase("small.test", "http://small.test/" + name, Guid.NewGuid().ToString(), "Photo", 1, "", "", "", null, name, "", null, null);
+        Assert.False(AnalysisManage.AnalyseFactory.GetAnalyzer("Photo").Analyzing(u, c));
+        Assert.Equal((byte)Entity.Enum.URLStatus.Fail, u.Type);
+        Assert.False(File.Exists(ComponentCaching.PhotoTargetPath + "Original/" + name));
+    }
+
     // V4: auto-match files the row's Area under its catalogue entry and hands the row on to the index (status 0).
     [Fact]
     public void AutoMatchFilesAreaUnderCatalogue()
@@ -164,6 +179,9 @@ public class ServicesTests
         Assert.Equal("http://" + Site + "/index.html", url);
         url = "mailto:editor@example.com";
         AnalysisManage.UrlParsing.GetPath("http://" + Site + "/", ref url, ref domain);
+        Assert.Equal("", url);
+        url = "http://[bad/";
+        Components.UrlParsing.GetPath("http://" + Site + "/", ref url, ref domain);
         Assert.Equal("", url);
     }
 

@@ -26,7 +26,8 @@ Public Class AdminTests
         Return page
     End Function
 
-    ' The form's fields as the page shows them (text, hidden, ticked boxes, chosen options), then the given name/value pairs.
+    ' The form's fields as the page shows them (text, hidden, ticked boxes, chosen options), then the given name/value pairs
+    ' (Nothing leaves a field out, as an unticked box).
     Friend Function Post(ByVal ParamArray fields() As String) As String
         Dim form As New Dictionary(Of String, String)
         For Each m As Match In Regex.Matches(page, "<input ((?:[^>""]|""[^""]*"")*)>")
@@ -42,7 +43,7 @@ Public Class AdminTests
             form(m.Groups(1).Value) = chosen.Groups(1).Value
         Next
         For i As Integer = 0 To fields.Length - 1 Step 2
-            form(fields(i)) = fields(i + 1)
+            If fields(i + 1) Is Nothing Then form.Remove(fields(i)) Else form(fields(i)) = fields(i + 1)
         Next
         Dim body As New List(Of String)
         For Each f As KeyValuePair(Of String, String) In form
@@ -139,18 +140,22 @@ Public Class AdminTests
     <Fact>
     Public Sub A5_AddedDomainIsSavedWithItsConfigAndEdited()
         LogIn("admin888")
-        AddDomain("a5.test", "cblUrlParsing$1", "AnalysisManage.PhotoUrlParsing")
+        AddDomain("a5.test", "txtPeriods", "")
+        Assert.Contains("<script>alert('周期和PR必须是数字')</script>", page)
+        AddDomain("a5.test", "cblUrlParsing$0", Nothing, "cblUrlParsing$1", "AnalysisManage.PhotoUrlParsing", "txtDomainFilters", "news/", "ddlIsFilter", "1")
         Assert.EndsWith("/DomainTextParsingConfig.aspx?Domain=a5.test", url)
         Dim file As String = DomainConfig + "a5.test.xml"
         Assert.Contains("<ClassName>AnalysisManage.PhotoUrlParsing</ClassName>", System.IO.File.ReadAllText(file))
 
         Open("DomainAdd.aspx?Domain=a5.test")
         Assert.Contains("checked=""checked"" value=""AnalysisManage.PhotoUrlParsing""", page)
+        Assert.DoesNotContain("checked=""checked"" value=""AnalysisManage.HtmlUrlParsing""", page)
         Assert.Contains("value=""AnalysisManage.FlashUrlParsing""", page)
-        Post("txtName", "改名", "cmdAdd", "修改")
+        Post("txtName", "改名", "txtDomainFilters", "", "ddlIsFilter", "0", "cmdAdd", "修改")
         Assert.EndsWith("/DomainList.aspx", url)
         Assert.Contains("<td>a5.test</td><td>改名</td><td>2</td>", page)
         Assert.Contains("<Name>改名</Name>", System.IO.File.ReadAllText(file))
+        Assert.DoesNotContain("news/", System.IO.File.ReadAllText(file))
         DeleteDomain("a5.test")
         System.IO.File.Delete(file)
     End Sub

@@ -49,7 +49,7 @@ Public Class ParsingSetupTests
         End Try
     End Sub
 
-    ' A6 groups: the first group added becomes the primary one; the second is edited, linked from the primary
+    '' A6 groups: the first group added becomes the primary one; the second is edited (renamed), linked from the primary
     ' group and given a field, which shows in its group when the type is chosen again; then it is deleted.
     <Fact>
     Public Sub A6_FieldGroupsAndTheirLinksAreSaved()
@@ -61,16 +61,16 @@ Public Class ParsingSetupTests
             site.Post("txtGroupName", "正文", "cmdGroupAdd", "添加组")
             site.Post("txtGroupName", "评论", "txtUrlFilter", "comment", "cmdGroupAdd", "添加组")
             site.Post("__EVENTTARGET", "gdvGroup", "__EVENTARGUMENT", "Edit$1")
-            site.Post("txtUrlFilter", "comment,reply", "cmdGroupAdd", "修改组")
+            site.Post("txtGroupName", "回复", "txtUrlFilter", "comment,reply", "cmdGroupAdd", "修改组")
             site.Post("gdvGroupLink$ctl02$txtBegin", "<a class=""more"" href=""", "gdvGroupLink$ctl02$txtEnd", """",
-                      "gdvGroupLink$ctl02$ddlMatchMode", "0", "gdvField$ctl04$ddlGroupList", "评论",
+                      "gdvGroupLink$ctl02$ddlMatchMode", "0", "gdvField$ctl04$ddlGroupList", "回复",
                       "gdvField$ctl04$txtParameters", "<span>(?<value>.*?)</span>", "cmdSave", "保存")
             Dim file As String = Saved("DomainConfig/a6g.test.xml")
-            Assert.Matches("<AssociateFields>\s*<TextFieldBase>\s*<MatchMode>General</MatchMode>(.|\n)*<Name>评论</Name>", file)
-            Assert.Matches("<Name>Area</Name>(.|\n)*<string>reply</string>(.|\n)*<Name>评论</Name>", file)
+            Assert.Matches("<AssociateFields>\s*<TextFieldBase>\s*<MatchMode>General</MatchMode>(.|\n)*<Name>回复</Name>", file)
+            Assert.Matches("<Name>Area</Name>(.|\n)*<string>reply</string>(.|\n)*<Name>回复</Name>", file)
             site.Open("DomainTextParsingConfig.aspx?Domain=a6g.test")
             site.Post("rblParsingType", "Article")
-            Assert.Matches("name=""gdvField\$ctl04\$ddlGroupList""[^>]*>\s*<option value=""正文"">正文</option>\s*<option selected=""selected"" value=""评论"">", site.page)
+            Assert.Matches("name=""gdvField\$ctl04\$ddlGroupList""[^>]*>\s*<option value=""正文"">正文</option>\s*<option selected=""selected"" value=""回复"">", site.page)
             site.Post("__EVENTTARGET", "gdvGroup", "__EVENTARGUMENT", "Delete$1")
             Assert.DoesNotContain("<string>reply</string>", Saved("DomainConfig/a6g.test.xml"))
         Finally
@@ -137,7 +137,7 @@ Public Class ParsingSetupTests
             site.Post("__EVENTTARGET", "GridView1", "__EVENTARGUMENT", "Edit$1")
             site.Post("txtDescription", "价格", "ddlDatabaseType", "money", "ddlCatalogs", "Area", "cmdAdd", "修改")
             site.Post("__EVENTTARGET", "GridView1", "__EVENTARGUMENT", "Delete$2")
-            Assert.Contains("<td>Price</td><td>价格</td><td>money</td><td> System.Double</td><td>keyword</td><td>可为空</td><td>不是</td><td>Area</td>", site.page)
+            Assert.Contains("<td>Price</td><td>价格</td><td>money</td><td>System.Double</td><td>keyword</td><td>可为空</td><td>不是</td><td>Area</td>", site.page)
             Assert.DoesNotContain("<Name>Old</Name>", Saved("ParsingType/SetupTest.xml"))
             site.Post("Button1", "创建或更新结果表")
             Assert.Equal("Guid,Title,Price,ChildGuids,SourceUrl,ID,Status", columns())
