@@ -19,12 +19,14 @@ mkdir -p run/log run/download run/index run/photo
 # the running programs' config folder, its paths pointed at this checkout
 [ -d run/config ] || { cp -r config run/config; sed -i "s|/work/main/|$PWD/|g" run/config/Component.config; }
 
-# MariaDB: a new database gets the schema (db/schema.sql) and the seeded admin; the tests use se_test
+# MariaDB: a new database gets the schema (db/schema.sql) and the seeded admin, an existing one the schema's
+# procedures again (the script keeps tables and rows); the tests use se_test
 up 3306 || { service mariadb start >/dev/null; wait_port 3306; }
 mariadb -e "CREATE USER IF NOT EXISTS 'se'@'localhost' IDENTIFIED BY 'se'; CREATE USER IF NOT EXISTS 'se'@'127.0.0.1' IDENTIFIED BY 'se';
   GRANT ALL ON *.* TO 'se'@'localhost'; GRANT ALL ON *.* TO 'se'@'127.0.0.1';"
 for db in searchengine se_test; do
-  mariadb -e "use $db" 2>/dev/null || { mariadb -e "CREATE DATABASE $db CHARACTER SET utf8mb4"; mariadb $db < db/schema.sql; }
+  mariadb -e "use $db" 2>/dev/null || mariadb -e "CREATE DATABASE $db CHARACTER SET utf8mb4"
+  mariadb $db < db/schema.sql
 done
 
 # The SQL Server stand-in (stubs/SqlServer) on 127.0.0.1:14330

@@ -299,8 +299,8 @@ BEGIN
   EXECUTE IMMEDIATE CONCAT('CREATE TEMPORARY TABLE url_out SELECT UrlID FROM ', t,
     ' WHERE Downloaded = 0 AND DownloadStatus = 0 ORDER BY UrlID LIMIT ?') USING DownloadNum;
   EXECUTE IMMEDIATE CONCAT('UPDATE ', t, ' u JOIN url_out o ON o.UrlID = u.UrlID SET u.DownloadStatus = 1');
-  EXECUTE IMMEDIATE CONCAT('SELECT u.UrlID AS urlid, u.SavePath, u.FileType, u.URL, u.Guid, IFNULL(u.ParentGuid, '''') AS ParentGuid,
-    IFNULL(u.ParentParsingType, '''') AS ParentParsingType FROM ', t, ' u JOIN url_out o ON o.UrlID = u.UrlID ORDER BY u.UrlID');
+  EXECUTE IMMEDIATE CONCAT('SELECT u.UrlID AS urlid, u.SavePath, u.FileType, u.URL, u.Guid, u.ParentGuid,
+    u.ParentParsingType FROM ', t, ' u JOIN url_out o ON o.UrlID = u.UrlID ORDER BY u.UrlID');
   DROP TEMPORARY TABLE url_out;
 END //
 

@@ -97,10 +97,7 @@ namespace AnalysisManage
                 Domain.DomainLog(DomainName, "analysis", TimeType); 
                 // A per-domain lock object keyed "Analyse"+name is registered when a domain begins
                 // and removed when it ends.
-                if (!Locker.LockerOjbect.ContainsKey("Analyse" + DomainName))
-                {
-                    Locker.LockerOjbect.Add("Analyse" + DomainName, new object());
-                }
+                Locker.GetLocker("Analyse", DomainName);
             }
             else
             {
@@ -109,10 +106,7 @@ namespace AnalysisManage
                 if (ComponentCaching.AnalysisServiceStatus)
                 {
                     Domain.DomainLog(DomainName, "analysis", TimeType);     
-                    if (Locker.LockerOjbect.ContainsKey("Analyse" + DomainName))
-                    {
-                        Locker.LockerOjbect.Remove("Analyse" + DomainName);
-                    }
+                    Locker.RemoveLocker("Analyse", DomainName);
                     // In continuous mode a finished domain is set back to status 0 with a last
                     // time two months earlier, so it becomes eligible for download again.
                     if (ComponentCaching.Incessancy)

@@ -36,7 +36,7 @@ namespace BLL
                 // The first count is read without the lock to skip locking for small buffers.
                 if (table.Rows.Count >= ComponentCaching.ResultSaveNum || MustSave)
                 {
-                    lock (Locker.LockerOjbect[ParsingType + "Result"])
+                    lock (Locker.GetLocker(ParsingType, "Result"))
                     {
                         // Fetched and counted again inside the lock, since another thread may have
                         // just flushed and cleared it.

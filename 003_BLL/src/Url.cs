@@ -40,7 +40,7 @@ namespace BLL
             domainBase.DomainName = strDomain;
             // Takes the same per-domain lock key as any other caller using "Analyse" plus the
             // domain, so fetches of the analysis list for one domain never overlap.
-            lock (Locker.LockerOjbect["Analyse" + strDomain])
+            lock (Locker.GetLocker("Analyse", strDomain))
             {
                 return url.GetAnalysisList(domainBase);//数据操作
             }
@@ -120,7 +120,7 @@ namespace BLL
             domainBase.DomainName = strDomain;
             // Guarded by the "Load" plus domain lock, separate from the "Analyse" lock, so
             // downloading and analysing one domain never block each other.
-            lock (Locker.LockerOjbect["Load" + strDomain])
+            lock (Locker.GetLocker("Load", strDomain))
             {
                 return GetDownloadList(domainBase);
             }
@@ -168,7 +168,7 @@ namespace BLL
                 // MustSave always forces a flush.
                 if (NewUrlList.Count >= ComponentCaching.NewUrlNum || MustSave)
                 {
-                    lock (Locker.LockerOjbect[Domain + "NewUrlPool"])
+                    lock (Locker.GetLocker(Domain, "NewUrlPool"))
                     {
                         // The pool is read again inside the lock because another thread may have
                         // flushed it after the unlocked check.
@@ -177,7 +177,7 @@ namespace BLL
                         NewUrl.NewUrlInsert(NewUrlList);
                         // Puts an empty list in the cache after the insert, so later URLs start a
                         // new batch.
-                        HttpRuntime.Cache.Insert(Domain + "NewUrlPool", new List<UrlBase>());
+                        HttpRuntime.Cache.Insert(Domain + "NewUrlPool", new List<UrlBase>(), null, System.Web.Caching.Cache.NoAbsoluteExpiration, System.Web.Caching.Cache.NoSlidingExpiration, System.Web.Caching.CacheItemPriority.NotRemovable, null);
                     }
                 }
 
@@ -185,11 +185,11 @@ namespace BLL
                 // pool of downloaded URLs.
                 if (MustSave)
                 {
-                    lock (Locker.LockerOjbect[Domain + "NewUrlPool"])
+                    lock (Locker.GetLocker(Domain, "NewUrlPool"))
                     {
                         HttpRuntime.Cache.Remove(Domain + "NewUrlPool");//新的URL地址
                     }
-                    lock (Locker.LockerOjbect[Domain + "UrlPool"])
+                    lock (Locker.GetLocker(Domain, "UrlPool"))
                     {
                         HttpRuntime.Cache.Remove(Domain + "UrlPool");//下载完成的URL地址池
                     }

@@ -113,8 +113,11 @@ Public Class CShared
             ' Opened read-only just to test whether the key exists.
             tmp = tmpOpenReg.OpenSubKey(SoftName)
             If tmp Is Nothing Then
-                tmpOpenReg.CreateSubKey(SoftName)
+                tmpOpenReg.CreateSubKey(SoftName).Close()
+            Else
+                tmp.Close()
             End If
+            tmpOpenReg.Close()
             myReg.Close()
         Catch ex As System.Exception
             Throw New System.Exception(ex.Message)
@@ -149,11 +152,11 @@ Public Class CShared
             Try
                 httpRes = httpReq.GetResponse
             Catch fe As Exception
+                ErrorLog(fe.Message & fe.StackTrace, "CDownload/DownloadPage")
                 httpRes = Nothing
             End Try
             If Not httpRes Is Nothing Then
                 objStream = httpRes.GetResponseStream
-                MsgBox(httpRes.ContentEncoding)
                 contentStr = httpRes.Headers.Item("Content-Type")
                 If Not contentStr Is Nothing Then
                     If contentStr.ToLower.IndexOf("charset") = -1 Then contentStr = ""
@@ -180,8 +183,8 @@ Public Class CShared
                 End If
                 strResult = objStreamReader.ReadToEnd()
                 objStreamReader.Close()
+                httpRes.Close()
             End If
-            httpRes.Close()
             Return strResult
         Catch ex As System.Exception
             ErrorLog(ex.Message & ex.StackTrace, "CDownload/DownloadPage")
@@ -268,7 +271,7 @@ Public Class CShared
     ''' <param name="Content">写入内容</param>
     ''' <param name="WritePath">写入路径</param>
     Shared Sub WriteText(ByVal Content As String, ByVal WritePath As String)
-        CreateDirectory(Path.GetDirectoryName(WritePath))
+        CreateDirectory(WritePath)
         ' The file is overwritten, not appended, and one CRLF is added after Content. GB2312
         ' writes no byte order mark. Reading the file back with ReadFile gives the right text
         ' only where Encoding.Default is a compatible Chinese code page.
@@ -280,7 +283,7 @@ Public Class CShared
     ''' 写文件
     ''' </summary>
     Shared Sub WriteText(ByVal Content As String, ByVal WritePath As String, ByVal Encoding As Encoding)
-        CreateDirectory(Path.GetDirectoryName(WritePath))
+        CreateDirectory(WritePath)
         Dim MyStream As StreamWriter
         MyStream = New StreamWriter(WritePath, False, Encoding)
         ' The given encoding decides whether a byte order mark is written. Encoding.UTF8, for
@@ -596,6 +599,7 @@ Public Class CShared
             End If
             Dim cb As New System.Drawing.Image.GetThumbnailImageAbort(AddressOf ThumbnailCallback)
             FixImg = img.GetThumbnailImage(imgWidth, imgHeight, cb, IntPtr.Zero) '用于生成原图的缩略图
+            img.Dispose()
             ' Only one axis can overflow after the cover fit, so either top or left is set and
             ' the other stays 0. Rows: CutType 1-3 keeps the top, 4-6 the middle, and anything
             ' else, including values outside 1-9, keeps the bottom.
@@ -632,6 +636,8 @@ Public Class CShared
                 format = FixImg.PixelFormat
                 Dim outBmp As Bitmap = New Bitmap(FixImg)
                 Dim SaveImg As System.Drawing.Bitmap = outBmp.Clone(ImgRectangle, format)
+                outBmp.Dispose()
+                FixImg.Dispose()
                 SaveImg.Save(SavePath, ImageEncoder, EncoderParams)
                 SaveImg.Dispose()
                 SaveImg = Nothing
@@ -697,6 +703,7 @@ Public Class CShared
             End If
             Dim cb As New System.Drawing.Image.GetThumbnailImageAbort(AddressOf ThumbnailCallback)
             FixImg = img.GetThumbnailImage(imgWidth, imgHeight, cb, IntPtr.Zero) '用于生成原图的缩略图
+            img.Dispose()
             FixImg.Save(SavePath, ImageEncoder, EncoderParams)
             FixImg.Dispose()
             FixImg = Nothing
@@ -745,7 +752,6 @@ Public Class CShared
         For Each mo As ManagementObject In moc
             ' With several processors, only the last one's ProcessorId is returned.
             result = mo.Properties("ProcessorId").Value.ToString()
-            Console.ReadLine()
         Next
         Return result
     End Function
@@ -825,6 +831,7 @@ Public Class CShared
         ' The whole file is read into memory. Its length must fit in Int32, or Convert.ToInt32
         ' throws.
         System.Web.HttpContext.Current.Response.BinaryWrite(reader.ReadBytes(Convert.ToInt32(F.Length)))
+        reader.Close()
         System.Web.HttpContext.Current.Response.Flush()
     End Sub
     ''' <summary>

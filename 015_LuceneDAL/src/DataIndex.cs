@@ -159,8 +159,8 @@ namespace LuceneDAL
                     // Throttles indexing by a configured delay per row, including skipped rows.
                     Thread.Sleep((int)ComponentCaching.IndexSleep);
                 }
-                // The writer is closed only on the success path; if an exception reaches the outer
-                // catch, it stays open.
+                // The writer is closed here and, when an exception reaches the outer catch, there, so
+                // its write lock never outlives the call.
                 fsWrite.Close();
                 // Rows that were indexed successfully have no entry; only failures appear in the
                 // result.
@@ -169,6 +169,10 @@ namespace LuceneDAL
             catch (Exception er)
             {
                 MessageLog.WriteLog(er, MethodInfo.GetCurrentMethod().DeclaringType.ToString() + ":" + MethodInfo.GetCurrentMethod().Name);
+                if (fsWrite != null)
+                {
+                    fsWrite.Close();
+                }
                 return null;
             }
         }

@@ -49,76 +49,86 @@ namespace LuceneDAL
             #region 完整代码
             Directory dir = FSDirectory.GetDirectory(IndexPath + ParsingType, false); //使用FSDirectory.GetDirectory方法读取本地文件夹
             IndexSearcher Isear = new IndexSearcher(dir);
-            Lucene.Net.Analysis.Chinese.Paragraph.IParagraph parag
-                = Lucene.Net.Analysis.Chinese.Paragraph.SingletonParagraph.Paragraph;
-            // The key goes through the same paragraph processing used at index time, so query
-            // terms split the same way as the indexed text.
-            Key=parag.ParagraphProcess(Key);
-            Query query = MultiFieldQueryParser.Parse(Key, Fields, Flages, analyzer);
-            Hits hit = Isear.Search(query);
-            int num = hit.Length();
-
-            RecordCount = num;
-            CreatePageIndex();
-            //创建高亮器
-            //格式化器 
-            SimpleHTMLFormatter sHtmlFormatter = new SimpleHTMLFormatter("<begin>", "<end>");
-            //高亮器 
-            Highlighter highlighter = new Highlighter(sHtmlFormatter, new QueryScorer(query));
-            // SearchTextLength is also used below as the cut-off for plain, unhighlighted text.
-            highlighter.SetTextFragmenter(new SimpleFragmenter(ComponentCaching.SearchTextLength));//参数是显示简介的文字总长度。
-            //创建结果数据表
-            DataTable table = CreateTable(ResultColumns);
-
-            for (int k = beginID; k <endID; k++)
+            // The searcher and the folder are closed on every way out, including a key that does
+            // not parse.
+            try
             {
-                DataRow dr = table.NewRow();
-                foreach (string col in ResultColumns)
+                Lucene.Net.Analysis.Chinese.Paragraph.IParagraph parag
+                    = Lucene.Net.Analysis.Chinese.Paragraph.SingletonParagraph.Paragraph;
+                // The key goes through the same paragraph processing used at index time, so query
+                // terms split the same way as the indexed text.
+                Key=parag.ParagraphProcess(Key);
+                Query query = MultiFieldQueryParser.Parse(Key, Fields, Flages, analyzer);
+                Hits hit = Isear.Search(query);
+                int num = hit.Length();
+
+                RecordCount = num;
+                CreatePageIndex();
+                //创建高亮器
+                //格式化器 
+                SimpleHTMLFormatter sHtmlFormatter = new SimpleHTMLFormatter("<begin>", "<end>");
+                //高亮器 
+                Highlighter highlighter = new Highlighter(sHtmlFormatter, new QueryScorer(query));
+                // SearchTextLength is also used below as the cut-off for plain, unhighlighted text.
+                highlighter.SetTextFragmenter(new SimpleFragmenter(ComponentCaching.SearchTextLength));//参数是显示简介的文字总长度。
+                //创建结果数据表
+                DataTable table = CreateTable(ResultColumns);
+
+                for (int k = beginID; k <endID; k++)
                 {
-                    // Fields that are not stored return null here, so non-stored columns fall
-                    // through to an empty value.
-                    string content = hit.Doc(k).Get(col);
+                    DataRow dr = table.NewRow();
+                    foreach (string col in ResultColumns)
+                    {
+                        // Fields that are not stored return null here, so non-stored columns fall
+                        // through to an empty value.
+                        string content = hit.Doc(k).Get(col);
                     
-                    TermFreqVector freq = Isear.GetIndexReader().GetTermFreqVector(hit.Id(k),col);
-                    // Only fields indexed with positions/offsets ("keyword") yield a
-                    // TermPositionVector; the others skip highlighting.
-                    if (freq is TermPositionVector)
-                    {
-                        TermPositionVector tv = (TermPositionVector)Isear.GetIndexReader().GetTermFreqVector(hit.Id(k), col);
-                        //将要使用的高亮文字的token放到TokenStream中 
-                        TokenStream tokenStream = TokenSources.GetTokenStream(tv);
-                        //取出最佳的3个片断，并使用...符号链接 
-                        content = highlighter.GetBestFragments(tokenStream, content, 3, "...");
-                        // Spaces are removed after highlighting because paragraph processing
-                        // inserted them between tokens at index time.
-                        content = content.Replace(" ", "");
-                        // Encoding happens after highlighting, so the "<begin>"/"<end>" markers
-                        // become "&lt;begin&gt;" and are then swapped for the configured styles;
-                        // the other text stays encoded.
-                        content = HtmlEncode(content);
-                        content = content.Replace("&lt;begin&gt;", System.Configuration.ConfigurationManager.AppSettings["BeginStyle"]);
-                        content = content.Replace("&lt;end&gt;", System.Configuration.ConfigurationManager.AppSettings["EndStyle"]);
-                        
-                        dr[col] = content;
-                    }
-                    // Falls back to the plain stored text when no fragment matched, for example
-                    // when highlighting returned an empty string.
-                    if (String.IsNullOrEmpty(Convert.ToString(dr[col])) && !String.IsNullOrEmpty(hit.Doc(k).Get(col)))
-                    {
-                        content = hit.Doc(k).Get(col);
-                        content = content.Replace(" ", "");
-                        if (content.Length > ComponentCaching.SearchTextLength)
+                        TermFreqVector freq = Isear.GetIndexReader().GetTermFreqVector(hit.Id(k),col);
+                        // Only fields indexed with positions/offsets ("keyword") yield a
+                        // TermPositionVector; the others skip highlighting.
+                        if (freq is TermPositionVector)
                         {
-                            dr[col] = HtmlEncode(content.Substring(0, ComponentCaching.SearchTextLength));
-                            continue;
+                            TermPositionVector tv = (TermPositionVector)Isear.GetIndexReader().GetTermFreqVector(hit.Id(k), col);
+                            //将要使用的高亮文字的token放到TokenStream中 
+                            TokenStream tokenStream = TokenSources.GetTokenStream(tv);
+                            //取出最佳的3个片断，并使用...符号链接 
+                            content = highlighter.GetBestFragments(tokenStream, content, 3, "...");
+                            // Spaces are removed after highlighting because paragraph processing
+                            // inserted them between tokens at index time.
+                            content = content.Replace(" ", "");
+                            // Encoding happens after highlighting, so the "<begin>"/"<end>" markers
+                            // become "&lt;begin&gt;" and are then swapped for the configured styles;
+                            // the other text stays encoded.
+                            content = HtmlEncode(content);
+                            content = content.Replace("&lt;begin&gt;", System.Configuration.ConfigurationManager.AppSettings["BeginStyle"]);
+                            content = content.Replace("&lt;end&gt;", System.Configuration.ConfigurationManager.AppSettings["EndStyle"]);
+                        
+                            dr[col] = content;
                         }
-                        dr[col] = HtmlEncode(content);
+                        // Falls back to the plain stored text when no fragment matched, for example
+                        // when highlighting returned an empty string.
+                        if (String.IsNullOrEmpty(Convert.ToString(dr[col])) && !String.IsNullOrEmpty(hit.Doc(k).Get(col)))
+                        {
+                            content = hit.Doc(k).Get(col);
+                            content = content.Replace(" ", "");
+                            if (content.Length > ComponentCaching.SearchTextLength)
+                            {
+                                dr[col] = HtmlEncode(content.Substring(0, ComponentCaching.SearchTextLength));
+                                continue;
+                            }
+                            dr[col] = HtmlEncode(content);
                        
+                        }
                     }
+                    table.Rows.Add(dr);
                 }
-                table.Rows.Add(dr);
+                return table;
             }
-            return table;
+            finally
+            {
+                Isear.Close();
+                dir.Close();
+            }
             #endregion
         }
         /// <summary>

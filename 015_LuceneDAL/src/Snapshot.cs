@@ -25,32 +25,41 @@ namespace LuceneDAL
             string IndexPath = ComponentCaching.IndexSavePath;
             Directory dir = FSDirectory.GetDirectory(IndexPath + ParsingType, false); //使用FSDirectory.GetDirectory方法读取本地文件夹
             IndexSearcher Isear = new IndexSearcher(dir);
-            Query query = new TermQuery(new Term("Guid", Guid));
-            Hits hit = Isear.Search(query);
-            IndexReader reader = Isear.GetIndexReader();
-            // Null means no document with that exact Guid exists in this type's index.
-            if (hit.Length() == 0)
+            // The searcher and the folder are closed on every way out, the early return too.
+            try
             {
-                return null;
-            }
-            ParsingTypeBase PType = SearchConfigCaching.ParsingType(ParsingType);
-            //创建结果集合
-            Dictionary<string, string> result = new Dictionary<string, string>();
-            string val;
-            foreach (FieldBase df in PType.Fields)
-            {
-                // Only the first hit is used; if there are duplicate Guids, the others are
-                // ignored.
-                val = hit.Doc(0).Get(df.Name);
-                // Fields stored as index-only, or left empty, are missing from the result.
-                if (!string.IsNullOrEmpty(val))
+                Query query = new TermQuery(new Term("Guid", Guid));
+                Hits hit = Isear.Search(query);
+                IndexReader reader = Isear.GetIndexReader();
+                // Null means no document with that exact Guid exists in this type's index.
+                if (hit.Length() == 0)
                 {
-                    // Spaces added by paragraph processing are stripped before encoding;
-                    // Description itself is not encoded.
-                    result.Add(df.Name, "<b>" + df.Description + "</b>:" + HtmlEncode(val.Replace(" ", "")));
+                    return null;
                 }
+                ParsingTypeBase PType = SearchConfigCaching.ParsingType(ParsingType);
+                //创建结果集合
+                Dictionary<string, string> result = new Dictionary<string, string>();
+                string val;
+                foreach (FieldBase df in PType.Fields)
+                {
+                    // Only the first hit is used; if there are duplicate Guids, the others are
+                    // ignored.
+                    val = hit.Doc(0).Get(df.Name);
+                    // Fields stored as index-only, or left empty, are missing from the result.
+                    if (!string.IsNullOrEmpty(val))
+                    {
+                        // Spaces added by paragraph processing are stripped before encoding;
+                        // Description itself is not encoded.
+                        result.Add(df.Name, "<b>" + df.Description + "</b>:" + HtmlEncode(val.Replace(" ", "")));
+                    }
+                }
+                return result;
             }
-            return result;
+            finally
+            {
+                Isear.Close();
+                dir.Close();
+            }
         }
         private static string HtmlEncode(string text)
         {

@@ -44,7 +44,7 @@ namespace ResultSqlDAL
                 //增加列
                 if (ds.Tables[0].Select("name='" + field.Name + "'").Length == 0)
                 {
-                    SQL = "ALTER TABLE dbo.Result_" + ParsingTypeName + " ADD\t" + field.Name + " ";
+                    SQL = "ALTER TABLE dbo.Result_" + ParsingTypeName + " ADD\t[" + field.Name + "] ";
                     // The int, datetime, float and money types are stored as varchar(400), the
                     // same mapping CreateTable uses, so parsed text values are written without
                     // type conversion.
@@ -78,7 +78,7 @@ namespace ResultSqlDAL
                 name = Convert.ToString(dr["name"]);
                 if (!PT.Fields.Exists(new Predicate<Entity.Config.FieldBase>(FindField)))
                 {
-                    SQL = "ALTER TABLE dbo.Result_" + ParsingTypeName + " DROP COLUMN " + dr["name"];
+                    SQL = "ALTER TABLE dbo.Result_" + ParsingTypeName + " DROP COLUMN [" + dr["name"] + "]";
                     DBUtility.SqlHelper.ExecuteNonQuery(SECaching.ConfigCaching.ComponentCaching.ResultConnString, CommandType.Text, SQL);
                 }
             }

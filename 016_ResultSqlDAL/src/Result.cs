@@ -121,7 +121,9 @@ namespace ResultSqlDAL
                     else
                     {
                         List<string> Parameters=new List<string>();
-                        SQL = CreateUpdateSQL(Row, ParsingType, ref Parameters);
+                        // The update text has its own variable, so a later parent row still gets
+                        // the insert.
+                        string UpdateSQL = CreateUpdateSQL(Row, ParsingType, ref Parameters);
                         SqlParameter[] Ps=new SqlParameter[Parameters.Count+1];
                         for (i = 0; i < Parameters.Count; i++)
                         {
@@ -131,7 +133,7 @@ namespace ResultSqlDAL
                             Ps[i] = new SqlParameter("@" + Parameters[i], Row[Parameters[i]]);
                         }
                         Ps[Parameters.Count] = new SqlParameter("@Guid", Row["Guid"]);
-                        DBUtility.SqlHelper.ExecuteNonQuery(SECaching.ConfigCaching.ComponentCaching.ResultConnString, CommandType.Text, SQL, Ps);
+                        DBUtility.SqlHelper.ExecuteNonQuery(SECaching.ConfigCaching.ComponentCaching.ResultConnString, CommandType.Text, UpdateSQL, Ps);
                     }
                 }
                 return string.Empty;

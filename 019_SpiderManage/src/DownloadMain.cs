@@ -67,12 +67,9 @@ namespace SpiderManage
 			if (TimeType == "begin")
 			{
 				BLL.Domain.DomainLog(DomainName, "spider", TimeType);
-				// The check avoids the exception that Add throws on a duplicate key when a site
-				// starts again.
-				if (!Pool.Locker.LockerOjbect.ContainsKey("Load" + DomainName))
-				{
-					Pool.Locker.LockerOjbect.Add("Load" + DomainName, new object());
-				}
+				// GetLocker adds the key only when it is missing, so a site that starts again
+				// keeps its lock.
+				Pool.Locker.GetLocker("Load", DomainName);
 
 			}
 			else
@@ -82,14 +79,8 @@ namespace SpiderManage
 				if (ConfigCaching.ComponentCaching.SpiderServiceStatus)
 				{
 					BLL.Domain.DomainLog(DomainName, "spider", TimeType);
-					if (Pool.Locker.LockerOjbect.ContainsKey("Load" + DomainName))
-					{
-						Pool.Locker.LockerOjbect.Remove("Load" + DomainName);
-					}
-					if (Pool.Locker.LockerOjbect.ContainsKey("DomainConfig" + DomainName))
-					{
-						Pool.Locker.LockerOjbect.Remove("DomainConfig" + DomainName);
-					}
+					Pool.Locker.RemoveLocker("Load", DomainName);
+					Pool.Locker.RemoveLocker("DomainConfig", DomainName);
 				}
 			}
 		}

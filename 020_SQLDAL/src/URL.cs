@@ -167,16 +167,15 @@ namespace SQLDAL
                     while (read.Read())
                     {
                         UrlBase o = new UrlBase();
-                        // Unlike GetAnalysisList, every column here is cast directly, so a null
-                        // ParentGuid or ParentParsingType makes the whole load fail and return
-                        // null.
+                        // As in GetAnalysisList, a null ParentGuid or ParentParsingType (a root URL)
+                        // reads as an empty string.
                         o.UrlID = (long)read["urlid"];
                         o.SavePath = (string)read["SavePath"];
                         o.FileType = (string)read["FileType"];
                         o.Url = (string)read["URL"];
                         o.Guid = (string)read["Guid"];
-                        o.ParentGuid = (string)read["ParentGuid"];
-                        o.ParentParsingType = (string)read["ParentParsingType"];
+                        o.ParentGuid = (read["ParentGuid"] == System.DBNull.Value) ? string.Empty : (string)read["ParentGuid"];
+                        o.ParentParsingType = (read["ParentParsingType"] == System.DBNull.Value) ? string.Empty : (string)read["ParentParsingType"];
 
                         listUrl.Add(o);
                     }
@@ -419,7 +418,8 @@ namespace SQLDAL
                     parameter3.Value = urlBase.Url;
 
                     SqlParameter parameter4 = com.Parameters.Add("@ParentID", SqlDbType.BigInt, 4);
-                    parameter4.Value = urlBase.ParentID;
+                    // A value left out (a root URL has no parent) is sent as DBNull, as NewUrlInsert does.
+                    parameter4.Value = (object)urlBase.ParentID ?? System.DBNull.Value;
 
                     SqlParameter parameter5 = com.Parameters.Add("@LinkTitle", SqlDbType.VarChar, 400);
                     parameter5.Value = urlBase.LinkTitle;
@@ -439,10 +439,10 @@ namespace SQLDAL
                     // These three names lack the @ prefix; SqlClient adds it when the command
                     // runs, so they bind the same way as the rest.
                     SqlParameter parameter10 = com.Parameters.Add("ParentGuid", SqlDbType.VarChar, 36);
-                    parameter10.Value = urlBase.ParentGuid;
+                    parameter10.Value = (object)urlBase.ParentGuid ?? System.DBNull.Value;
 
                     SqlParameter parameter11 = com.Parameters.Add("ParentParsingType", SqlDbType.VarChar, 30);
-                    parameter11.Value = urlBase.ParentParsingType;
+                    parameter11.Value = (object)urlBase.ParentParsingType ?? System.DBNull.Value;
 
                     SqlParameter parameter12 = com.Parameters.Add("Guid", SqlDbType.VarChar, 36);
                     parameter12.Value = urlBase.Guid;

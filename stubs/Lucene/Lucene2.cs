@@ -79,6 +79,7 @@ namespace Lucene.Net.Store
     public abstract class Directory
     {
         internal LStore.Directory Inner;
+        public void Close() { Inner.Dispose(); }
     }
     public class FSDirectory : Directory
     {
@@ -189,6 +190,8 @@ namespace Lucene.Net.Search
             return new Hits(inner, inner.Search(query.Inner, System.Math.Max(1, reader.Inner.MaxDoc)).ScoreDocs);
         }
         public IndexReader GetIndexReader() { return reader; }
+        /// <summary>Closes the reader the searcher opened; the directory stays open.</summary>
+        public void Close() { reader.Inner.Dispose(); }
     }
     public class Hits
     {

@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Linq;
 using AutoMatchManage;
 using Lucene.Net.Search;
 using LuceneDAL;
@@ -41,6 +42,30 @@ public class LuceneTests
         Index("杭州西湖", "西湖风景");
         Index("杭州灵隐寺", "寺庙");
         Assert.Equal(2, Search("杭州").Rows.Count);
+    }
+
+    // The index files the process holds open or mapped.
+    static int Open(string folder)
+    {
+        System.Diagnostics.ProcessStartInfo ls = new System.Diagnostics.ProcessStartInfo("ls", "-l /proc/" + System.Diagnostics.Process.GetCurrentProcess().Id + "/fd");
+        ls.UseShellExecute = false; ls.RedirectStandardOutput = true;
+        string fds = System.Diagnostics.Process.Start(ls).StandardOutput.ReadToEnd();
+        return fds.Split('\n').Concat(System.IO.File.ReadAllLines("/proc/self/maps")).Count(l => l.Contains(folder));
+    }
+
+    // Searches and snapshots close the index they open, so a busy site does not run out of file handles.
+    [Fact]
+    public void SearchAndSnapshotCloseTheIndex()
+    {
+        string guid = Index("苏州园林", "园林");
+        string folder = System.IO.Path.GetFullPath(SECaching.ConfigCaching.ComponentCaching.IndexSavePath.Replace('\\', '/') + "Article");
+        int before = Open(folder);
+        for (int i = 0; i < 20; i++)
+        {
+            Search("园林");
+            new Snapshot().GetSnapshot("Article", guid);
+        }
+        Assert.Equal(before, Open(folder));
     }
 
     // AutoMatch files a text under the deepest related catalogue entry whose description holds one of its words.

@@ -144,6 +144,24 @@ public class ServicesTests
         Assert.Equal((byte)0, Column("select Status from Result_Article where Guid=@v", guid));
     }
 
+    // V2 saves a batch in which a child row comes before a new parent row: the child fills its parent and the new
+    // parent row is inserted.
+    [Fact]
+    public void ChildRowBeforeParentRowBothSaved()
+    {
+        string parent = SaveArticle("庙会", "", 0), other = Guid.NewGuid().ToString();
+        foreach (string[] r in new[] { new[] { Guid.NewGuid().ToString(), parent }, new[] { other, "" } })
+        {
+            DataRow row = SECaching.Pool.ParsingResultCache.GetRow("Article");
+            row["Guid"] = r[0]; row["ParentGuid"] = r[1]; row["SourceUrl"] = "http://" + Site + "/news/" + r[0] + ".html";
+            row["Title"] = "灯会"; row["Content"] = "灯会"; row["Area"] = ""; row["Status"] = 0;
+            SECaching.Pool.ParsingResultCache.ResultAdd(row, "Article");
+        }
+        BLL.Result.ResultAdd(true);
+        Assert.Equal("灯会", Column("select Title from Result_Article where Guid=@v", parent));
+        Assert.Equal("灯会", Column("select Title from Result_Article where Guid=@v", other));
+    }
+
     // V3: the index service indexes new rows of each parsing type and marks them indexed (1).
     [Fact]
     public void IndexServiceMarksRowsIndexed()
@@ -231,5 +249,19 @@ public class ServicesTests
         t.Rows.Add("ok", "http://" + Site + "/ok", "郁金香", "花卉", "");
         t.Rows.Add("bad", "http://" + Site + "/bad", "牡丹", "", "");
         Assert.Equal(new Dictionary<string, int> { { "bad", 5 } }, new LuceneDAL.DataIndex().Index(t, "Article"));
+    }
+
+    // A batch that fails part way (here two rows of one Guid) still closes the index, so the next batch is written.
+    [Fact]
+    public void IndexFailingPartWayLeavesIndexWritable()
+    {
+        DataTable t = new DataTable();
+        foreach (string c in new[] { "Guid", "SourceUrl", "Title", "Content", "Area" }) t.Columns.Add(c);
+        t.Rows.Add("twice", "http://" + Site + "/a", "牡丹", "", "");
+        t.Rows.Add("twice", "http://" + Site + "/b", "牡丹", "", "");
+        Assert.Null(new LuceneDAL.DataIndex().Index(t, "Article"));
+        t.Rows.Clear();
+        t.Rows.Add("bad", "http://" + Site + "/bad", "牡丹", "", "");
+        Assert.NotNull(new LuceneDAL.DataIndex().Index(t, "Article"));
     }
 }

@@ -93,8 +93,8 @@ namespace SECaching.ConfigCaching
         }
         public static string DefaultDownload
         {
-            // This reads the DownloadImg key, the same one PhotoDownload reads.
-            get { return ComponentCache.GetKey("DownloadImg").ToString(); }
+            // The same DefaultDownload key that DownLoadClass falls back to.
+            get { return ComponentCache.GetKey("DefaultDownload").ToString(); }
         }
         public static int AnalysDepth
         {

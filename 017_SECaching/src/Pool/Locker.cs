@@ -14,25 +14,30 @@ namespace SECaching.Pool
         }
         /// <summary>
         /// Returns the lock object for the key Type + Name, creating it on first use.
-        /// ParsingResultCache keeps its "Result" keys in the same dictionary.
+        /// ParsingResultCache keeps its "Result" keys in the same dictionary. The dictionary is
+        /// read and written only under its own lock, since several threads add keys at once.
         /// </summary>
         public static Object GetLocker(string Type,string Name)
         {
-            
-            if (LockerOjbect.ContainsKey(Type + Name))
+            lock (LockerOjbect)
+            {
+                if (LockerOjbect.ContainsKey(Type + Name))
+                    return LockerOjbect[Type + Name];
+
+                LockerOjbect.Add(Type + Name, new object());
                 return LockerOjbect[Type + Name];
- 
-            LockerOjbect.Add(Type + Name, new object());
-            return LockerOjbect[Type + Name];
+            }
         }
         /// <summary>
         /// After removal, the next GetLocker call creates a new lock object.
         /// </summary>
         public static void RemoveLocker(string Type, string Name)
         {
-            if (LockerOjbect.ContainsKey(Type + Name))
-                LockerOjbect.Remove(Type + Name);
-
+            lock (LockerOjbect)
+            {
+                if (LockerOjbect.ContainsKey(Type + Name))
+                    LockerOjbect.Remove(Type + Name);
+            }
         }
         
     }

@@ -12,9 +12,9 @@ namespace SECaching.Pool
     public class ParsingResultCache
     {
         /// <summary>
-        /// Builds the empty result table once per parsing type. The per-type lock object is created
-        /// under the shared dictionary lock, and the table is then created under that per-type
-        /// lock.
+        /// Builds the empty result table once per parsing type. The per-type lock object comes from
+        /// Locker.GetLocker, which creates it under the shared dictionary lock, and the table is
+        /// then created under that per-type lock.
         /// </summary>
         private static void init(string ParsingType)
         {
@@ -22,25 +22,16 @@ namespace SECaching.Pool
             {
                 if (System.Web.HttpRuntime.Cache[ParsingType + "Result"] == null)
                 {
-
-                    if (!Locker.LockerOjbect.ContainsKey(ParsingType + "Result"))
-                    {
-                        lock (Locker.LockerOjbect)
-                        {
-                            if (!Locker.LockerOjbect.ContainsKey(ParsingType + "Result"))
-                                Locker.LockerOjbect.Add(ParsingType + "Result", new object());
-                        }
-                    }
                     // The cache is checked again inside the lock because another thread may have
                     // inserted the table while this one waited.
-                    lock (Locker.LockerOjbect[ParsingType + "Result"])
+                    lock (Locker.GetLocker(ParsingType, "Result"))
                     {
                         if (System.Web.HttpRuntime.Cache[ParsingType + "Result"] == null)
                         {
 
-                            // No dependency or expiry is given, so the table stays until the cache
-                            // evicts it.
-                            System.Web.HttpRuntime.Cache.Insert(ParsingType + "Result", CreateTable(ParsingType));
+                            // No dependency or expiry is given and the cache may not evict it, so the
+                            // buffered rows stay until they are saved.
+                            System.Web.HttpRuntime.Cache.Insert(ParsingType + "Result", CreateTable(ParsingType), null, System.Web.Caching.Cache.NoAbsoluteExpiration, System.Web.Caching.Cache.NoSlidingExpiration, System.Web.Caching.CacheItemPriority.NotRemovable, null);
                         }
                     }
 
@@ -105,7 +96,7 @@ namespace SECaching.Pool
 
                 // Rows are added under the same per-type lock that guards table creation, because
                 // a DataTable must not be written by several threads at once.
-                lock (Locker.LockerOjbect[ParsingType + "Result"])
+                lock (Locker.GetLocker(ParsingType, "Result"))
                 {
                     DataTable dt =(DataTable)System.Web.HttpRuntime.Cache[ParsingType + "Result"];
                     // The row must come from GetRow for the same parsing type. A row from another

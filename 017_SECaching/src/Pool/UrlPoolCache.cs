@@ -22,48 +22,29 @@ namespace SECaching.Pool
             //如果对应域名的UrlPool或NewUrlPool 没有初始化的则进行初始化操作
             if (System.Web.HttpRuntime.Cache[Domain + "UrlPool"] == null)
             {
-                // The check outside the global lock skips it once the per-domain lock exists. The
-                // repeated check inside stops two threads from adding the same key, which Add
-                // would reject.
-                if (!Locker.LockerOjbect.ContainsKey(Domain + "UrlPool"))
-                {
-                    lock (Locker.LockerOjbect)
-                    {
-                        if (!Locker.LockerOjbect.ContainsKey(Domain + "UrlPool"))
-                            //如果加载key为对应域名的UrlPool锁不存在就进行添加锁操作
-                            Locker.LockerOjbect.Add(Domain + "UrlPool", new Object());
-                    }
-                }
-                // Locking per domain and checking the cache again means only one thread inserts
-                // the pool. A second Insert would replace a pool that other threads already hold.
-                lock (Locker.LockerOjbect[Domain + "UrlPool"])
+                // The per-domain lock comes from Locker.GetLocker, which creates it under the
+                // dictionary's own lock. Locking per domain and checking the cache again means only
+                // one thread inserts the pool. A second Insert would replace a pool that other
+                // threads already hold. The pools are kept until the domain is saved, never
+                // dropped by the cache.
+                lock (Locker.GetLocker(Domain, "UrlPool"))
                 {
                     if (System.Web.HttpRuntime.Cache[Domain + "UrlPool"] == null)
                         //如果存储URL池为对应域名的UrlPool当前为空   则进行新建特定域名的UrlPool
-                        System.Web.HttpRuntime.Cache.Insert(Domain + "UrlPool", new Dictionary<string, string>());
+                        System.Web.HttpRuntime.Cache.Insert(Domain + "UrlPool", new Dictionary<string, string>(), null, Cache.NoAbsoluteExpiration, Cache.NoSlidingExpiration, CacheItemPriority.NotRemovable, null);
                         
                 }
             }
 
             if (System.Web.HttpRuntime.Cache[Domain + "NewUrlPool"] == null)
             {
-                if (!Locker.LockerOjbect.ContainsKey(Domain + "NewUrlPool"))
-                {
-                    lock (Locker.LockerOjbect)
-                    {
-                        //如果加载key为对应域名的NewUrlPool锁不存在就进行添加锁操作
-                        if (!Locker.LockerOjbect.ContainsKey(Domain + "NewUrlPool"))
-                            Locker.LockerOjbect.Add(Domain + "NewUrlPool", new Object());
-                    }
-                }
-             
                 // The same double-checked creation as UrlPool, with its own lock, so UrlAdd can
                 // hold the UrlPool lock while it calls UrlBaseAdd.
-                lock (Locker.LockerOjbect[Domain + "NewUrlPool"])
+                lock (Locker.GetLocker(Domain, "NewUrlPool"))
                 {
                     if (System.Web.HttpRuntime.Cache[Domain + "NewUrlPool"] == null)
                         //如果存储URL池为对应域名的NewUrlPool当前为空   则进行新建特定域名的NewUrlPool
-                        System.Web.HttpRuntime.Cache.Insert(Domain + "NewUrlPool", new List<UrlBase>());
+                        System.Web.HttpRuntime.Cache.Insert(Domain + "NewUrlPool", new List<UrlBase>(), null, Cache.NoAbsoluteExpiration, Cache.NoSlidingExpiration, CacheItemPriority.NotRemovable, null);
                         
                 }
             }
@@ -111,7 +92,7 @@ namespace SECaching.Pool
                 init(Domain);
                 // The check and the add run under one lock, so two threads cannot both find the
                 // address absent.
-                lock (Locker.LockerOjbect[Domain + "UrlPool"])
+                lock (Locker.GetLocker(Domain, "UrlPool"))
                 {
 
                     if (!((Dictionary<string, string>)System.Web.HttpRuntime.Cache[Domain + "UrlPool"]).ContainsKey(urlBase.Url))
@@ -144,7 +125,7 @@ namespace SECaching.Pool
             {
                 // Always reached while the caller holds the UrlPool lock. The locks are always
                 // taken in the order UrlPool, then NewUrlPool.
-                lock (Locker.LockerOjbect[Domain + "NewUrlPool"])
+                lock (Locker.GetLocker(Domain, "NewUrlPool"))
                 {
                     ((List<UrlBase>)System.Web.HttpRuntime.Cache[Domain + "NewUrlPool"]).Add(urlBase);
                 }
