@@ -174,10 +174,14 @@ namespace BLL
                         // flushed it after the unlocked check.
                         NewUrlList = UrlPoolCacheing.NewUrlPool(Domain);
 
-                        NewUrl.NewUrlInsert(NewUrlList);
+                        // A failed insert keeps the pool, so its URLs are tried again with the next save.
+                        if (!NewUrl.NewUrlInsert(NewUrlList))
+                        {
+                            return false;
+                        }
                         // Puts an empty list in the cache after the insert, so later URLs start a
                         // new batch.
-                        HttpRuntime.Cache.Insert(Domain + "NewUrlPool", new List<UrlBase>(), null, System.Web.Caching.Cache.NoAbsoluteExpiration, System.Web.Caching.Cache.NoSlidingExpiration, System.Web.Caching.CacheItemPriority.NotRemovable, null);
+                        HttpRuntime.Cache.Insert(Domain + "NewUrlPool", new List<UrlBase>());
                     }
                 }
 

@@ -22,10 +22,8 @@ Partial Class Default2
         If s Is Nothing Then
             Exit Sub
         End If
-        If Request.QueryString("PageIndex") Is Nothing Then
+        If Not Integer.TryParse(Request.QueryString("PageIndex"), objSearch.PageIndex) Then
             objSearch.PageIndex = 1
-        Else
-            objSearch.PageIndex = CInt(Request.QueryString("PageIndex"))
         End If
         objSearch.PageSize = s.PageSize
 

@@ -25,9 +25,10 @@ namespace FormatterDAL
             try
             {
                 BinaryFormatter binFormatter = new BinaryFormatter();
-                FileStream filestream = new FileStream(DomainName + ".bin", FileMode.Create);   
-                binFormatter.Serialize(filestream, Config);
-                filestream.Close();
+                using (FileStream filestream = new FileStream(DomainName + ".bin", FileMode.Create))
+                {
+                    binFormatter.Serialize(filestream, Config);
+                }
                 return true;
             }
             catch (Exception ex)

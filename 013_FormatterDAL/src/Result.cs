@@ -16,9 +16,10 @@ namespace FormatterDAL
                 BinaryFormatter binFormatter = new BinaryFormatter();
                 string FilePath = CreateSavePath(ParsingType);
                 Disk.CreateDirectory(ConfigCaching.ComponentCaching.ResultSavePath + FilePath);
-                FileStream filestream = new FileStream(ConfigCaching.ComponentCaching.ResultSavePath + FilePath, FileMode.Create);
-                binFormatter.Serialize(filestream, Table);
-                filestream.Close();
+                using (FileStream filestream = new FileStream(ConfigCaching.ComponentCaching.ResultSavePath + FilePath, FileMode.Create))
+                {
+                    binFormatter.Serialize(filestream, Table);
+                }
                 return FilePath;
             }
             catch (Exception ex)
@@ -45,7 +46,8 @@ namespace FormatterDAL
         {
             string FilePath = ParsingType ;
             DateTime Now = System.DateTime.Now;
-            FilePath = ParsingType + @"\" + Now.ToShortDateString() + @"\" +Now.ToShortTimeString().Replace(":","")+Now.Millisecond+ ".bin";
+            // A Guid ends the name, so two saves in the same millisecond get files of their own.
+            FilePath = ParsingType + @"\" + Now.ToShortDateString() + @"\" +Now.ToShortTimeString().Replace(":","")+Now.Millisecond+ "_" + Guid.NewGuid().ToString("N") + ".bin";
             return FilePath;
         }
     }

@@ -102,6 +102,8 @@ namespace ServiceManage
                 }
                 System.Threading.Thread.Sleep(5 * 1000);//5秒
             }
+            // The site's own pool is shut down once its workers are done, so its threads end.
+            TaskThread.Shutdown();
             // The result is added and the end time logged only after all workers for the site have
             // completed.
             ResultAdd(mConfig.Domain);

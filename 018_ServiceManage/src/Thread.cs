@@ -23,8 +23,7 @@ namespace ServiceManage
 
         #region ServiceManage.Thread
         /// <summary>
-        /// An exception here is logged, not rethrown, so any field after the failing step keeps its
-        /// default value.
+        /// An exception here is logged and rethrown, so no worker runs half-built.
         /// </summary>
         public Thread(Config.DomainConfigBase Config)
         {
@@ -43,6 +42,7 @@ namespace ServiceManage
             catch (Exception ex)
             {
                 MessageLog.WriteLog(ex.Message, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ":" + System.Reflection.MethodBase.GetCurrentMethod().Name);
+                throw;
             }
         }
         #endregion

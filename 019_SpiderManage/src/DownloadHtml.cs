@@ -147,10 +147,10 @@ namespace SpiderManage
 		{
 			string str4 = "";
 			str4 = tmp1;
-			// Everything after "charset=" is taken as the name; e.g. "text/html; charset=utf-8"
-			// gives "utf-8". Anything after the name, such as a further parameter, is kept too.
+			// The text after "charset=" up to the next ";" is the name, without quotes; e.g.
+			// "text/html; charset=\"utf-8\"; x=1" gives "utf-8".
 			int index = str4.IndexOf("charset=") + 8;
-			str4 = str4.Substring(index, str4.Length - index);
+			str4 = str4.Substring(index, str4.Length - index).Split(';')[0].Trim().Trim('"');
 			return str4;
 		}
 

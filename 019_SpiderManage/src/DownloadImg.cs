@@ -28,14 +28,16 @@ namespace SpiderManage
 			{
 				return true;
 			}
+			HttpWebResponse response = null;
+			System.Drawing.Image sourimg = null;
 			try
 			{
 				WebRequest request = WebRequest.Create(Url);
 				// Timeout is 150 seconds.
 				request.Timeout = 1000 * 150;
-				HttpWebResponse response = (HttpWebResponse)request.GetResponse();
+				response = (HttpWebResponse)request.GetResponse();
 				//创建本地文件写入流
-				System.Drawing.Image sourimg = new System.Drawing.Bitmap(response.GetResponseStream());
+				sourimg = new System.Drawing.Bitmap(response.GetResponseStream());
 				sourimg.Save(Components.Disk.CheckAndCreatFile(Path,true).Replace('\\', System.IO.Path.DirectorySeparatorChar));
 			}
 			catch (Exception e)
@@ -45,6 +47,13 @@ namespace SpiderManage
 				// Any network, decoding or disk error becomes a false result for the caller's
 				// failure count.
 				result = false;
+			}
+			finally
+			{
+				// The bitmap and the response are released on success and failure alike, so their
+				// connections do not pile up.
+				if (sourimg != null) sourimg.Dispose();
+				if (response != null) response.Close();
 			}
 			return result;
 		}

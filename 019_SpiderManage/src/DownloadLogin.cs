@@ -145,6 +145,8 @@ namespace SpiderManage
 				System.IO.StreamReader reader = new System.IO.StreamReader(resstream, System.Text.Encoding.Default);
 
 				string htmlCode = reader.ReadToEnd();
+				reader.Close();
+				response.Close();
 			}
 			catch (Exception ex)
 			{
@@ -171,6 +173,8 @@ namespace SpiderManage
 			System.IO.Stream resstream = response.GetResponseStream();
 			System.IO.StreamReader reader = new System.IO.StreamReader(resstream, System.Text.Encoding.Default);
 			string htmlCode = reader.ReadToEnd();
+			reader.Close();
+			response.Close();
 			return htmlCode;
 		}
 
@@ -190,9 +194,9 @@ namespace SpiderManage
 				HttpWebRequest request = WebRequest.Create(url) as HttpWebRequest;
 				request.ContentType = "application/x-www-form-urlencoded";
 				request.Method = "POST";
-				// Length is in characters, which only matches the encoded byte count for
-				// single-byte text.
-				request.ContentLength = indata.Length;
+				// The body is written as its encoded bytes, so the length is their count.
+				byte[] data = myEncoding.GetBytes(indata);
+				request.ContentLength = data.Length;
 
 				// Recreating the container here keeps a null container from failing the request.
 				if (this.cookie == null)
@@ -203,9 +207,7 @@ namespace SpiderManage
 				this.SetRequestHeaders(request, myWebHeaders);
 
 				Stream myRequestStream = request.GetRequestStream();
-				StreamWriter myStreamWriter = new StreamWriter(myRequestStream, myEncoding);
-				myStreamWriter.Write(indata);
-				myStreamWriter.Close();
+				myRequestStream.Write(data, 0, data.Length);
 				myRequestStream.Close();
 
 				HttpWebResponse response = request.GetResponse() as HttpWebResponse;

@@ -92,10 +92,10 @@ namespace SpiderManage
 				byte Status = 0;
 				int errorNum = 0;
 				string path = string.Empty;
-				foreach (Entity.UrlBase urladdr in urlList)
+				foreach (Entity.UrlBase urladdr in urlList.ToArray())
 				{
 					// Once the service is switched off, each remaining address is dropped from the
-					// list rather than downloaded.
+					// list rather than downloaded; the loop runs over a copy, so removing is safe.
 					if (ServiceStatus() == false)
 					{
 						urlList.Remove(urladdr);

@@ -22,10 +22,11 @@ namespace AutoMatchManage
         /// </summary>
         public string Match(string CatalogName, string key)
         {
+            IndexSearcher searcher = null;
             try
             {
                 RAMDirectory ramDirectory = SECaching.CatalogCache.GetRamDirector(CatalogName);
-                IndexSearcher searcher = new IndexSearcher(ramDirectory);
+                searcher = new IndexSearcher(ramDirectory);
                 key = StringUtility.FilteCode(key);
                 if (string.IsNullOrEmpty(key.Trim()))
                 {
@@ -70,6 +71,11 @@ namespace AutoMatchManage
             {
                 MessageLog.WriteLog(error, MethodBase.GetCurrentMethod().DeclaringType.ToString() + ":" + MethodBase.GetCurrentMethod().Name);
                 return string.Empty;
+            }
+            finally
+            {
+                // The searcher is closed on every way out; the cached catalogue index stays open.
+                if (searcher != null) searcher.Close();
             }
         }
 

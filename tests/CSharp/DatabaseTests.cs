@@ -66,6 +66,16 @@ public class DatabaseTests
         Assert.True(domain.Delete(d));
     }
 
+    // V2: links found for a domain whose URL table is gone are not saved; they stay pooled and the save says so.
+    [Fact]
+    public void FailedSaveOfNewLinksKeepsThemPooled()
+    {
+        string d = Unique("gone");
+        SECaching.Pool.UrlPoolCacheing.UrlAdd(d, new UrlBase(d, "http://" + d + "/a.htm", Guid.NewGuid().ToString(), "Html", 1, "A", "", "", null, "a.htm", "A", null, null));
+        Assert.False(BLL.Url.NewUrlInsert(d, true));
+        Assert.Single(SECaching.Pool.UrlPoolCacheing.NewUrlPool(d));
+    }
+
     // V1/V2 domain rounds: download hands a due domain out once, its end makes it due for analysis, which hands it
     // out once; the resets at service start give back what was out; continuous mode makes it due for download again.
     [Fact]

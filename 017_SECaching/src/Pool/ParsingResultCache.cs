@@ -29,9 +29,9 @@ namespace SECaching.Pool
                         if (System.Web.HttpRuntime.Cache[ParsingType + "Result"] == null)
                         {
 
-                            // No dependency or expiry is given and the cache may not evict it, so the
-                            // buffered rows stay until they are saved.
-                            System.Web.HttpRuntime.Cache.Insert(ParsingType + "Result", CreateTable(ParsingType), null, System.Web.Caching.Cache.NoAbsoluteExpiration, System.Web.Caching.Cache.NoSlidingExpiration, System.Web.Caching.CacheItemPriority.NotRemovable, null);
+                            // No dependency or expiry is given, so the table stays until the cache
+                            // evicts it.
+                            System.Web.HttpRuntime.Cache.Insert(ParsingType + "Result", CreateTable(ParsingType));
                         }
                     }
 

@@ -25,13 +25,12 @@ namespace SECaching.Pool
                 // The per-domain lock comes from Locker.GetLocker, which creates it under the
                 // dictionary's own lock. Locking per domain and checking the cache again means only
                 // one thread inserts the pool. A second Insert would replace a pool that other
-                // threads already hold. The pools are kept until the domain is saved, never
-                // dropped by the cache.
+                // threads already hold.
                 lock (Locker.GetLocker(Domain, "UrlPool"))
                 {
                     if (System.Web.HttpRuntime.Cache[Domain + "UrlPool"] == null)
                         //如果存储URL池为对应域名的UrlPool当前为空   则进行新建特定域名的UrlPool
-                        System.Web.HttpRuntime.Cache.Insert(Domain + "UrlPool", new Dictionary<string, string>(), null, Cache.NoAbsoluteExpiration, Cache.NoSlidingExpiration, CacheItemPriority.NotRemovable, null);
+                        System.Web.HttpRuntime.Cache.Insert(Domain + "UrlPool", new Dictionary<string, string>());
                         
                 }
             }
@@ -44,7 +43,7 @@ namespace SECaching.Pool
                 {
                     if (System.Web.HttpRuntime.Cache[Domain + "NewUrlPool"] == null)
                         //如果存储URL池为对应域名的NewUrlPool当前为空   则进行新建特定域名的NewUrlPool
-                        System.Web.HttpRuntime.Cache.Insert(Domain + "NewUrlPool", new List<UrlBase>(), null, Cache.NoAbsoluteExpiration, Cache.NoSlidingExpiration, CacheItemPriority.NotRemovable, null);
+                        System.Web.HttpRuntime.Cache.Insert(Domain + "NewUrlPool", new List<UrlBase>());
                         
                 }
             }
