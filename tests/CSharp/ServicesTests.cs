@@ -240,12 +240,19 @@ public class ServicesTests
         Assert.True(new AnalysisManage.FieldMatch.GeneralMatch(f).Match(ref html, ref result));
     }
 
+    // The columns of an "Article" batch as the index service reads it from Result_Article.
+    static DataTable ArticleTable()
+    {
+        DataTable t = new DataTable();
+        foreach (string c in new[] { "Guid", "SourceUrl", "Title", "Content", "Area" }) t.Columns.Add(c);
+        return t;
+    }
+
     // The index gives a row whose required field is empty status 5 and leaves indexed rows out of its answer.
     [Fact]
     public void IndexGivesStatus5ToRowMissingRequiredField()
     {
-        DataTable t = new DataTable();
-        foreach (string c in new[] { "Guid", "SourceUrl", "Title", "Content", "Area" }) t.Columns.Add(c);
+        DataTable t = ArticleTable();
         t.Rows.Add("ok", "http://" + Site + "/ok", "郁金香", "花卉", "");
         t.Rows.Add("bad", "http://" + Site + "/bad", "牡丹", "", "");
         Assert.Equal(new Dictionary<string, int> { { "bad", 5 } }, new LuceneDAL.DataIndex().Index(t, "Article"));
@@ -255,8 +262,7 @@ public class ServicesTests
     [Fact]
     public void IndexFailingPartWayLeavesIndexWritable()
     {
-        DataTable t = new DataTable();
-        foreach (string c in new[] { "Guid", "SourceUrl", "Title", "Content", "Area" }) t.Columns.Add(c);
+        DataTable t = ArticleTable();
         t.Rows.Add("twice", "http://" + Site + "/a", "牡丹", "", "");
         t.Rows.Add("twice", "http://" + Site + "/b", "牡丹", "", "");
         Assert.Null(new LuceneDAL.DataIndex().Index(t, "Article"));
