@@ -126,8 +126,9 @@ public class ServicesTests
         DomainConfigBase c = new DomainConfigBase();
         c.Domain = "small.test";
         string name = Guid.NewGuid().ToString("N") + ".jpg";
-        Directory.CreateDirectory(ComponentCaching.DownLoadSavePath.TrimEnd('\\') + "/small.test/Photo");
-        using (System.Drawing.Bitmap b = new System.Drawing.Bitmap(20, 20)) b.Save(ComponentCaching.DownLoadSavePath.TrimEnd('\\') + "/small.test/Photo/" + name, System.Drawing.Imaging.ImageFormat.Jpeg);
+        string folder = ComponentCaching.DownLoadSavePath.TrimEnd('\\') + "/small.test/Photo";
+        Directory.CreateDirectory(folder);
+        using (System.Drawing.Bitmap b = new System.Drawing.Bitmap(20, 20)) b.Save(folder + "/" + name, System.Drawing.Imaging.ImageFormat.Jpeg);
         UrlBase u = new UrlBase("small.test", "http://small.test/" + name, Guid.NewGuid().ToString(), "Photo", 1, "", "", "", null, name, "", null, null);
         Assert.False(AnalysisManage.AnalyseFactory.GetAnalyzer("Photo").Analyzing(u, c));
         Assert.Equal((byte)Entity.Enum.URLStatus.Fail, u.Type);

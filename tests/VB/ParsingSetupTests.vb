@@ -49,7 +49,7 @@ Public Class ParsingSetupTests
         End Try
     End Sub
 
-    '' A6 groups: the first group added becomes the primary one; the second is edited (renamed), linked from the primary
+    ' A6 groups: the first group added becomes the primary one; the second is edited (renamed), linked from the primary
     ' group and given a field, which shows in its group when the type is chosen again; then it is deleted.
     <Fact>
     Public Sub A6_FieldGroupsAndTheirLinksAreSaved()
