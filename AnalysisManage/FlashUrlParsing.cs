@@ -17,7 +17,7 @@ namespace AnalysisManage
         /// 获取Url数据分析
         /// </summary>
         /// <returns></returns>
-        public override MatchCollection GetUrlMatchs()
+        public override MatchCollection GetUrlMatches()
         {
             // This pattern has no named URL group, so Groups["URL"] is empty in GetNewUrl and
             // these matches are never queued.

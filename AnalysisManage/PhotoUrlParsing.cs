@@ -18,7 +18,7 @@ namespace AnalysisManage
         /// 获取Url数据分析
         /// </summary>
         /// <returns></returns>
-        public override MatchCollection GetUrlMatchs()
+        public override MatchCollection GetUrlMatches()
         {
             // Captures the img src as URL. There is no LinkTitle group, so link titles come out
             // empty.

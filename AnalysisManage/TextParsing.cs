@@ -28,21 +28,18 @@ namespace AnalysisManage
         {
             try
             {
-                bool Result = true;
                 int GroupNumber = textParsingBase.FieldGroups.Count;
-                FieldGroupBase DefaultGroup;
                 foreach (FieldGroupBase fieldGroupBase in textParsingBase.FieldGroups)
                 {
                     // The associated fields of the primary group are followed only when there is
                     // more than one group; the primary group is still analyzed afterwards.
                     if (fieldGroupBase.IsPrimary && GroupNumber >1)
                     {
-                        DefaultGroup = fieldGroupBase;
-                        AssociateFieldAnalyse(DefaultGroup, textParsingBase.Name);
+                        AssociateFieldAnalyse(fieldGroupBase, textParsingBase.Name);
                     }
                     GroupFieldAnalyse(fieldGroupBase, textParsingBase);
                 }
-                return Result;
+                return true;
             }
             catch (Exception ex)
             {
@@ -61,14 +58,14 @@ namespace AnalysisManage
             try
             {
                 AnalysisManage.FieldMatch.FieldMatch fieldMatch;
-                UrlBase URL;
+                UrlBase childUrl;
                 object objColumn;
                 string Url;
                 string Domain;
                 string guid;
-                foreach (TextFieldBase textfileField in DefaultGroup.AssociateFields)
+                foreach (TextFieldBase textField in DefaultGroup.AssociateFields)
                 {
-                    fieldMatch = Factory.CreateFieldMatch(textfileField.MatchMode, textfileField);
+                    fieldMatch = Factory.CreateFieldMatch(textField.MatchMode, textField);
                     objColumn = null;
                     if (fieldMatch.Match(ref _Html, ref objColumn))
                     {
@@ -82,8 +79,8 @@ namespace AnalysisManage
                                 guid = System.Guid.NewGuid().ToString();
                                 // Child pages are queued as "html" and carry this page's GUID and
                                 // parsing name, so their rows can later be linked to this one.
-                                URL = new UrlBase(_UrlBase.Domain, Url, guid, "html", 1, "", _UrlBase.Url, _UrlBase.Title, _UrlBase.UrlID, UrlParsing.GetSavePath(new System.Uri(Url), guid), "", _UrlBase.Guid,ParsingTypeName);
-                                UrlPoolCacheing.UrlAdd(_UrlBase.Domain, URL);
+                                childUrl = new UrlBase(_UrlBase.Domain, Url, guid, "html", 1, "", _UrlBase.Url, _UrlBase.Title, _UrlBase.UrlID, UrlParsing.GetSavePath(new System.Uri(Url), guid), "", _UrlBase.Guid,ParsingTypeName);
+                                UrlPoolCacheing.UrlAdd(_UrlBase.Domain, childUrl);
                             }                            
                         }
                     }
@@ -116,7 +113,7 @@ namespace AnalysisManage
                     {
                         return;
                     }
-                    bool bl = false;
+                    bool success = false;
                     int Status = 0;
                     // Each group takes its own row from the cache; a row is kept only when every
                     // field succeeds.
@@ -137,34 +134,34 @@ namespace AnalysisManage
                     // Marked failed first; on success this is left as is, and on failure it
                     // becomes Noworth.
                     _UrlBase.Type = (byte)URLStatus.Faile;
-                    foreach (TextFieldBase textfileField in fieldGroupBase.TextFields)
+                    foreach (TextFieldBase textField in fieldGroupBase.TextFields)
                     {
-                        fieldMatch = Factory.CreateFieldMatch(textfileField.MatchMode, textfileField);
-                        object o = null;
-                        bl = fieldMatch.Match(ref _Html, ref o);
+                        fieldMatch = Factory.CreateFieldMatch(textField.MatchMode, textField);
+                        object value = null;
+                        success = fieldMatch.Match(ref _Html, ref value);
                         // The first field that fails stops the group, and the row is not added.
-                        if (!bl)
+                        if (!success)
                         {
                             break;
                         }
                         string objColumn;
-                        if (o == null)
+                        if (value == null)
                         {
                             objColumn = "";
                         }
                         else
                         {
-                            objColumn = o.ToString();
+                            objColumn = value.ToString();
                         }
-                        if (Status == 0 && !string.IsNullOrEmpty(textfileField.Field.MatchCatalog) && textfileField.Field.MatchCatalog != "无")
+                        if (Status == 0 && !string.IsNullOrEmpty(textField.Field.MatchCatalog) && textField.Field.MatchCatalog != "无")
                         {
                             Status = 2;
                         }
                         // IsFilePath has the form "flag:fileType"; "0:" means a plain value, and
                         // flag "1" means the value is a file URL to download.
-                        if (textfileField.Field.IsFilePath != "0:")
+                        if (textField.Field.IsFilePath != "0:")
                         {
-                            string[] FilePathInfo = textfileField.Field.IsFilePath.Split(":".ToCharArray());
+                            string[] FilePathInfo = textField.Field.IsFilePath.Split(":".ToCharArray());
                             if (FilePathInfo[0] == "1")
                             {
                                 string Domain = string.Empty;
@@ -175,25 +172,25 @@ namespace AnalysisManage
                                     // The file name is the page GUID plus the link's extension,
                                     // under a folder built from the current time.
                                     SavePath += "\\" + _UrlBase.Guid + System.IO.Path.GetExtension(objColumn);
-                                    UrlBase URL = new UrlBase(_UrlBase.Domain, objColumn, System.Guid.NewGuid().ToString(), FilePathInfo[1], 1, "", _UrlBase.Url, _UrlBase.Title, _UrlBase.UrlID, SavePath, _UrlBase.Title, _UrlBase.Guid, textParsingBase.Name);
-                                    UrlPoolCacheing.UrlAdd(_UrlBase.Domain, URL);
-                                    row[textfileField.Field.Name] = SavePath;
+                                    UrlBase fileUrl = new UrlBase(_UrlBase.Domain, objColumn, System.Guid.NewGuid().ToString(), FilePathInfo[1], 1, "", _UrlBase.Url, _UrlBase.Title, _UrlBase.UrlID, SavePath, _UrlBase.Title, _UrlBase.Guid, textParsingBase.Name);
+                                    UrlPoolCacheing.UrlAdd(_UrlBase.Domain, fileUrl);
+                                    row[textField.Field.Name] = SavePath;
                                 }
-                                else if (!textfileField.Field.IsNull)
+                                else if (!textField.Field.IsNull)
                                 {
                                     // A file URL that cannot be resolved fails the row unless the
                                     // field allows null.
-                                    bl = false;
+                                    success = false;
                                 }
                             }
                         }
                         else
                         {
-                            row[textfileField.Field.Name] = objColumn;
+                            row[textField.Field.Name] = objColumn;
                         }
                     }
                     row["Status"] = Status;
-                    if (bl)
+                    if (success)
                     {
                         ParsingResultCache.ResultAdd(row, textParsingBase.Name);
                     }
@@ -221,11 +218,11 @@ namespace AnalysisManage
             if (FieldGroup.UrlFilter != null)
             {
                 bool Result = false;
-                Regex ckeckReg;
+                Regex checkReg;
                 foreach (string PreRule in FieldGroup.UrlFilter)
                 {
-                    ckeckReg = new Regex(PreRule);
-                    if (ckeckReg.Match(Url).Success)
+                    checkReg = new Regex(PreRule);
+                    if (checkReg.Match(Url).Success)
                     {
                         Result = true;
                         break;
@@ -244,14 +241,12 @@ namespace AnalysisManage
         {
             try
             {
-                string Year = "";
                 System.DateTime DateTimeNow = System.DateTime.Now;
                 // Path made of the short date with '-' replaced by '\', then the hour, then the
                 // sum of minute, second and millisecond. Example: 12:30:15.250 gives hour 12 and
                 // 30+15+250=295. The separator depends on the culture date format, and different
                 // times can give the same sum.
-                Year = DateTimeNow.ToShortDateString().Replace("-", "\\") + "\\" + DateTimeNow.Hour + "\\" + (DateTimeNow.Minute + DateTimeNow.Second + DateTimeNow.Millisecond);
-                return Year;
+                return DateTimeNow.ToShortDateString().Replace("-", "\\") + "\\" + DateTimeNow.Hour + "\\" + (DateTimeNow.Minute + DateTimeNow.Second + DateTimeNow.Millisecond);
             }
             catch (Exception ex)
             {

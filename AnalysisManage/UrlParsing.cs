@@ -51,7 +51,7 @@ namespace AnalysisManage
         {
             try
             {
-                MatchCollection MC = this.GetUrlMatchs();
+                MatchCollection MC = this.GetUrlMatches();
                 // With no matches nothing is queued.
                 if (MC.Count < 1) return;
                 string  NewURL = string.Empty;
@@ -69,7 +69,7 @@ namespace AnalysisManage
                     // are kept; an empty ParentDomain keeps every URL.
                     if (string.IsNullOrEmpty(_DomainConfig.ParentDomain) || NewURL.IndexOf(_DomainConfig.ParentDomain, StringComparison.CurrentCultureIgnoreCase) >= 0)
                     {
-                        if (DomainFliter(NewURL) && NewURL.Length >= 1 && Domain.Length >= 1)
+                        if (DomainFilter(NewURL) && NewURL.Length >= 1 && Domain.Length >= 1)
                         {
                             // URLs already in this domain's pool are skipped, so a link seen twice
                             // is queued only once.
@@ -125,7 +125,6 @@ namespace AnalysisManage
                 System.Uri NewUri = new Uri(UrlBase, strNewURL);
                 strNewURL = NewUri.ToString();
                 strDomain = NewUri.Host;
-                strDomain = strDomain;
                 return;
             }
             catch
@@ -177,19 +176,17 @@ namespace AnalysisManage
         /// </summary>
         /// <param name="Url"></param>
         /// <returns></returns>
-        private bool DomainFliter(string Url)
+        private bool DomainFilter(string Url)
         {
             if (_DomainConfig.DomainFilters == null) return true;
             if (_DomainConfig.DomainFilters.Length == 0) return true;
-            bool result;
             if (_DomainConfig.IsFilter)
             {
                 foreach (string Parameter in _DomainConfig.DomainFilters)
                 {
                     if (System.Text.RegularExpressions.Regex.Match(Url, Parameter, RegexOptions.Singleline | RegexOptions.IgnoreCase).Success)
                     {
-                        result = false;
-                        return result;
+                        return false;
                     }
                 }
                 return true;
@@ -200,8 +197,7 @@ namespace AnalysisManage
                 {
                     if (System.Text.RegularExpressions.Regex.Match(Url, Parameter, RegexOptions.Singleline | RegexOptions.IgnoreCase).Success)
                     {
-                        result = true;
-                        return result;
+                        return true;
                     }
                 }
                 return false;
@@ -209,7 +205,7 @@ namespace AnalysisManage
         
         }
 
-        public abstract MatchCollection GetUrlMatchs();
+        public abstract MatchCollection GetUrlMatches();
 
         public abstract string GetTitle();
 

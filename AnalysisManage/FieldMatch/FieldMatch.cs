@@ -76,7 +76,7 @@ namespace AnalysisManage.FieldMatch
                 {
                     _Result = regMatch.Groups["value"].Value;
                     // Tags are removed from the captured value before formatting and trimming.
-                    _Result = Regex.Replace(_Result.ToString(), "<.*?>", "");
+                    _Result = Regex.Replace(_Result, "<.*?>", "");
                     _Result = StringUtility.ResultFormat(_Result);
                     _Result = _Result.Trim();
                 }

@@ -19,7 +19,7 @@ namespace AnalysisManage
         /// 获取Url数据分析
         /// </summary>
         /// <returns></returns>
-        public override MatchCollection GetUrlMatchs()
+        public override MatchCollection GetUrlMatches()
         {
             // Captures the href value as URL and the anchor's inner content as LinkTitle. Quotes
             // are optional, and the '|' inside the brackets is a literal character.

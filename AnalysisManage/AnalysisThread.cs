@@ -121,7 +121,7 @@ namespace AnalysisManage
                             System.IO.File.Delete(sourcePath);
                         }
                     }
-                    System.Threading.Thread.Sleep((int)ComponentCaching.AnalysisSleep);
+                    System.Threading.Thread.Sleep(ComponentCaching.AnalysisSleep);
                 }
             }
             catch (Exception ex)

@@ -35,21 +35,21 @@ namespace AnalysisManage
                 bool Result = true;
                 // Forward slashes become backslashes and leading backslashes are trimmed, so the
                 // save path can be joined after the domain and type folders.
-                string Soureseo = ComponentCaching.DownLoadSavePath + "\\" + DomainConfig.Domain + "\\" + urlBase.FileType + "\\" + urlBase.SavePath.Replace('/', '\\').TrimStart('\\');
-                if (!File.Exists(Soureseo))
+                string sourcePath = ComponentCaching.DownLoadSavePath + "\\" + DomainConfig.Domain + "\\" + urlBase.FileType + "\\" + urlBase.SavePath.Replace('/', '\\').TrimStart('\\');
+                if (!File.Exists(sourcePath))
                 {
                     urlBase.Type = (byte)URLStatus.Worth;
                     return false;
                 }
-                FileInfo SoureseoInfo = new FileInfo(Soureseo);
+                FileInfo sourceInfo = new FileInfo(sourcePath);
                 // Files under 10000 bytes are marked TooSmall only when they have no parent GUID.
-                if (SoureseoInfo.Length < 10000 && string.IsNullOrEmpty(urlBase.ParentGuid))
+                if (sourceInfo.Length < 10000 && string.IsNullOrEmpty(urlBase.ParentGuid))
                 {
                     urlBase.Type = (byte)URLStatus.TooSmall;
                     Result = false;
                 }
-                Image SoureseoImage = System.Drawing.Image.FromFile(Soureseo.Replace('\\', System.IO.Path.DirectorySeparatorChar));
-                if (SoureseoImage.Width < ComponentCaching.PhotoMinSize || SoureseoImage.Height < ComponentCaching.PhotoMinSize)
+                Image sourceImage = System.Drawing.Image.FromFile(sourcePath.Replace('\\', System.IO.Path.DirectorySeparatorChar));
+                if (sourceImage.Width < ComponentCaching.PhotoMinSize || sourceImage.Height < ComponentCaching.PhotoMinSize)
                 {
                     // A parent GUID stored as the text "null" counts as missing here, but not in
                     // the byte-size check above.
@@ -62,7 +62,7 @@ namespace AnalysisManage
                 }
                 // The image is disposed before the copy and any later delete, because the loaded
                 // image keeps its file open.
-                SoureseoImage.Dispose();
+                sourceImage.Dispose();
                 // An image rejected above keeps its TooSmall or Fail status and is not stored.
                 if (!Result)
                 {
@@ -86,13 +86,13 @@ namespace AnalysisManage
                 System.IO.File.Copy(ComponentCaching.DownLoadSavePath + "\\" + DomainConfig.Domain + "\\" + urlBase.FileType + "\\" + urlBase.SavePath, ComponentCaching.PhotoTargetPath + "Original\\" + urlBase.SavePath, true);
                 row["SavePath"] = urlBase.SavePath;
                 Disk.CreateDirectory(ComponentCaching.PhotoTargetPath + "Small\\" + urlBase.SavePath);
-                Photo.CreateScaleThumbnailImage(ComponentCaching.PhotoTargetPath + "Original\\" + urlBase.SavePath, ComponentCaching.PhotoTargetPath + "Small\\" + urlBase.SavePath, (int)ComponentCaching.ThumbnailSize);
+                Photo.CreateScaleThumbnailImage(ComponentCaching.PhotoTargetPath + "Original\\" + urlBase.SavePath, ComponentCaching.PhotoTargetPath + "Small\\" + urlBase.SavePath, ComponentCaching.ThumbnailSize);
                 row["Status"] = 0;
                 ParsingResultCache.ResultAdd(row, "Photo");
                 urlBase.Type = (byte)URLStatus.Success;
                 if (ComponentCaching.IsDeleteFile)
                 {
-                    System.IO.File.Delete(Soureseo);
+                    System.IO.File.Delete(sourcePath);
                 }
                 return Result;
             }

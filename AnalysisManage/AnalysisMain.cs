@@ -54,8 +54,8 @@ namespace AnalysisManage
         {
             try
             {
-                AnalysisThread BT = new AnalysisThread((DomainConfigBase)obj);
-                BT.TaskThreadMain();
+                AnalysisThread thread = new AnalysisThread((DomainConfigBase)obj);
+                thread.TaskThreadMain();
                 return true;
             }
             catch (Exception ex)
@@ -77,8 +77,8 @@ namespace AnalysisManage
         /// <returns></returns>
         public override Entity.DomainBase DomainLoad()
         { 
-            Domain dp = new Domain();
-            DomainBase domainBase = dp.AnalysisLoad();
+            Domain domainBLL = new Domain();
+            DomainBase domainBase = domainBLL.AnalysisLoad();
             if (domainBase == null) return null;
             // A domain record with an empty name counts as no domain loaded.
             if (domainBase.DomainName.Length < 1) return null;

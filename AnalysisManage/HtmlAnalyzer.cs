@@ -42,10 +42,10 @@ namespace AnalysisManage
                 // turned back into bytes and decoded as big5.
                 if (System.Text.RegularExpressions.Regex.Match(_html, "<META[^>]*?charset\\=big5[^>]*?>", RegexOptions.Compiled | RegexOptions.IgnoreCase).Success)
                 {
-                    System.Text.Encoding utf8 = System.Text.Encoding.Default;
-                    byte[] utf = utf8.GetBytes(_html);
+                    System.Text.Encoding defaultEncoding = System.Text.Encoding.Default;
+                    byte[] bytes = defaultEncoding.GetBytes(_html);
                     System.Text.Encoding big5 = System.Text.Encoding.GetEncoding("big5");
-                    _html = big5.GetString(utf);
+                    _html = big5.GetString(bytes);
                 }
                 // Preparation runs before title extraction and parsing, so every parser sees the
                 // same normalized HTML.
@@ -53,14 +53,14 @@ namespace AnalysisManage
                 // The title is set on the URL before the parsers run, because child URLs copy it
                 // as their parent title.
                 urlBase.Title = GetPageTitle();
-                Assembly ass;
+                Assembly assembly;
                 UrlParsing parse;
                 foreach (UrlParsingBase up in domainConfigBase.UrlParsings)
                 {
                     // Parser types come from configuration by assembly and class name; a wrong
                     // name makes the cast or call fail and drops into the catch below.
-                    ass = Assembly.Load(up.AssemblyName);
-                    parse = (UrlParsing)ass.CreateInstance(up.ClassName);
+                    assembly = Assembly.Load(up.AssemblyName);
+                    parse = (UrlParsing)assembly.CreateInstance(up.ClassName);
                     parse._Html = _html;
                     parse._ParentUrlBase = urlBase;
                     parse._DomainConfig = domainConfigBase;
@@ -69,9 +69,8 @@ namespace AnalysisManage
                 }
                 foreach (TextParsingBase tp in domainConfigBase.TextParsings)
                 {
-                    ass = Assembly.Load(tp.AssemblyName);
-                    TextParsing parsing;
-                    parsing = (TextParsing)ass.CreateInstance(tp.ClassName);
+                    assembly = Assembly.Load(tp.AssemblyName);
+                    TextParsing parsing = (TextParsing)assembly.CreateInstance(tp.ClassName);
                     parsing._Html = _html;
                     parsing._UrlBase = urlBase;
                     parsing.ParsingText(tp);
