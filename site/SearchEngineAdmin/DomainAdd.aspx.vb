@@ -57,7 +57,6 @@ Public Class SearchAdmin_DomainAdd
                     ' loaded text across the save postback.
                     Me.txtDomain.Enabled = False
                     Me.txtPR.Text = domainBase.PR
-                    Me.txtDomain.Enabled = False
                     Me.txtName.Text = domainBase.Name
                     Me.txtParentDomain.Text = domainBase.ParentDomain
                     Me.txtTagName.Text = domainBase.TagName
@@ -70,17 +69,16 @@ Public Class SearchAdmin_DomainAdd
                     Else
                         Me.ddlIsFill.Items.FindByValue("0").Selected = True
                     End If
-                    Me.ddlStatus.Items.FindByValue(domainBase.Status).Selected = True
                     Me.cmdAdd.Text = "修改"
                     lblTitle.Text = "修改域基本信息"
 
                     Dim config As Entity.Config.DomainConfigBase = SECaching.ConfigCaching.SearchConfigCaching.DomainConfig(domainBase.DomainName)
                     If Not config Is Nothing Then
                         If (Not config.DomainFilters Is Nothing) Then
-                            For Each domianFilter As String In config.DomainFilters
+                            For Each domainFilter As String In config.DomainFilters
                                 ' Writes one filter per line. The save handler splits on the same
                                 ' Chr(10).
-                                Me.txtDomainFilters.Text &= domianFilter & Chr(10)
+                                Me.txtDomainFilters.Text &= domainFilter & Chr(10)
                             Next
                         End If
                         Me.txtLoginUrl.Text = config.LoginInfo.LoginUrl
@@ -128,7 +126,7 @@ Public Class SearchAdmin_DomainAdd
     End Sub
 
 
-    Protected Sub Button1_Click1(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
+    Protected Sub cmdAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
         txtDomain.Text = txtDomain.Text.Trim()
         txtName.Text = txtName.Text.Trim()
         Dim bllDomain As New BLL.Domain()
@@ -180,9 +178,9 @@ Public Class SearchAdmin_DomainAdd
             Dim listDomainFilters As List(Of String) = New List(Of String)()
             ' Splits on LF. The per-line Trim removes the CR from CRLF input, and blank lines are
             ' skipped.
-            For Each domainFilters As String In Me.txtDomainFilters.Text.Trim().Split(Chr(10))
-                If Not String.IsNullOrEmpty(domainFilters.Trim()) Then
-                    listDomainFilters.Add(domainFilters.Trim())
+            For Each domainFilter As String In Me.txtDomainFilters.Text.Trim().Split(Chr(10))
+                If Not String.IsNullOrEmpty(domainFilter.Trim()) Then
+                    listDomainFilters.Add(domainFilter.Trim())
                 End If
             Next
             ' The filters and the filter flag are those on the page, so removing all lines clears them.

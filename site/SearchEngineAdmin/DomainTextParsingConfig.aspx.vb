@@ -16,7 +16,7 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
         End If
     End Sub
 
-    Private Function EndsWithSaurus(ByVal s As FieldBase) As Boolean
+    Private Function FieldExists(ByVal s As FieldBase) As Boolean
         If s.Name = name Then
             Return True
         Else
@@ -60,7 +60,7 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
 
 
             If (ckbDefault.Checked = True) Then
-                CannelGroupDefault(textParsing)
+                CancelGroupDefault(textParsing)
             Else
                 Dim fieldGroup As Entity.Config.FieldGroupBase = textParsing.FieldGroups.Find(AddressOf FindDefaultGroup)
                 If fieldGroup Is Nothing Then
@@ -104,7 +104,7 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
         bindFieldValue()
     End Sub
 
-    Public Sub CannelGroupDefault(ByRef textParsingType As TextParsingBase)
+    Public Sub CancelGroupDefault(ByRef textParsingType As TextParsingBase)
         Dim fieldgroup As Entity.Config.FieldGroupBase = textParsingType.FieldGroups.Find(AddressOf FindDefaultGroup)
 
         If fieldgroup IsNot Nothing Then
@@ -209,14 +209,14 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
         pnlGroup.Visible = False
         rblGetMode.SelectedItem.Selected = False
         rblGetMode.Items(0).Selected = True
-        ChangParsingType(rblParsingType.SelectedItem.Text)
+        ChangeParsingType(rblParsingType.SelectedItem.Text)
         If gdvGroup.Rows.Count > 1 Then
             rblGetMode.Items(1).Selected = True
             pnlGroup.Visible = True
         End If
     End Sub
 
-    Private Sub ChangParsingType(ByVal ParsingName As String)
+    Private Sub ChangeParsingType(ByVal ParsingName As String)
         pnlFieldConfig.Visible = True
         gdvField.DataSource = WebHelper.WebHelperComponents.GetParsingType(ParsingName)
         gdvField.DataKeyNames = New String() {"Name"}
@@ -368,7 +368,7 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
         End If
     End Sub
 
-    Protected Sub RadioButtonList1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rblGetMode.SelectedIndexChanged
+    Protected Sub rblGetMode_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rblGetMode.SelectedIndexChanged
         If rblGetMode.SelectedValue = 1 Then
             pnlGroup.Visible = True
         Else
@@ -469,14 +469,12 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
 
         Dim count As Short = gdvField.Rows.Count
         Dim idx As Short
-        Dim patterm As String, match As Match, value As String
+        Dim pattern As String, match As Match
         For idx = 0 To count - 1
-            patterm = CType(gdvField.Rows(idx).FindControl("txtParameters"), TextBox).Text.Trim
+            pattern = CType(gdvField.Rows(idx).FindControl("txtParameters"), TextBox).Text.Trim
 
-            match = Regex.Match(html, patterm, RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.Singleline)
+            match = Regex.Match(html, pattern, RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.Singleline)
             If match.Success Then
-                value = match.Groups("value").Value
-                value = Components.StringUtility.ResultFormat(match.Groups("value").Value)
                 CType(gdvField.Rows(idx).FindControl("txtEnd"), TextBox).Text = Components.StringUtility.ResultFormat(match.Groups("value").Value)
             End If
         Next

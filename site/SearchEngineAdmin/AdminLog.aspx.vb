@@ -8,14 +8,14 @@ Partial Class AdAdmin_AdminLog
 
     Protected Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim bllAdmin As New BLL.Admin()
-        Dim Entity As AdminBase
+        Dim admin As AdminBase
         
-        Entity = bllAdmin.Load(txtUserID.Text.Trim())
+        admin = bllAdmin.Load(txtUserID.Text.Trim())
         
-        If Entity IsNot Nothing Then
-            If (Entity.Password = CShared.MD5(Entity.AdminID.ToLower() + "PASSWORD_SALT_PLACEHOLDER" + txtPassword.Text)) Then
-                HttpContext.Current.Session("AdminID") = Entity.AdminID
-                HttpContext.Current.Session("ParentID") = Entity.ParentID
+        If admin IsNot Nothing Then
+            If (admin.Password = CShared.MD5(admin.AdminID.ToLower() + "PASSWORD_SALT_PLACEHOLDER" + txtPassword.Text)) Then
+                HttpContext.Current.Session("AdminID") = admin.AdminID
+                HttpContext.Current.Session("ParentID") = admin.ParentID
                 HttpContext.Current.Response.Redirect("DomainList.aspx")
             Else
                 CShared.OutAlert("用户名或密码错误")

@@ -28,17 +28,17 @@ Public Class SearchEngineAdmin_ParsingType
         End If
     End Sub
     Protected Sub cmdAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
-        Dim t As New BLL.TextParsingAssembly
+        Dim textParsingAssembly As New BLL.TextParsingAssembly
         Dim textParsing As TextParsingAssemblyBase = SECaching.ConfigCaching.SearchConfigCaching.TextParsingAssembly()
         ' Only the Chinese name is trimmed; the other three fields are stored as typed. Names are
         ' not checked for duplicates.
         textParsing.Assemblys.Add(New AssemblyItemBase(txtName.Text, txtChineseName.Text.Trim(), _
                                                               txtAssemblyName.Text, txtClassName.Text))
-        t.Write(textParsing)
+        textParsingAssembly.Write(textParsing)
         Response.Redirect("ParsingType.aspx")
     End Sub
     Protected Sub GridView1_RowDeleting(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewDeleteEventArgs) Handles GridView1.RowDeleting
-        Dim t As New BLL.TextParsingAssembly
+        Dim textParsingAssembly As New BLL.TextParsingAssembly
         Dim textParsing As TextParsingAssemblyBase = SECaching.ConfigCaching.SearchConfigCaching.TextParsingAssembly()
         For Each Item As AssemblyItemBase In textParsing.Assemblys
             If Item.Name = GridView1.DataKeys(e.RowIndex).Value.ToString Then
@@ -49,7 +49,7 @@ Public Class SearchEngineAdmin_ParsingType
             End If
         Next
         ' Runs even when no name matched, writing the configuration back unchanged.
-        t.Write(textParsing)
+        textParsingAssembly.Write(textParsing)
         Response.Redirect("ParsingType.aspx")
     End Sub
 End Class

@@ -16,7 +16,7 @@ Partial Class SearchAdmin_DomainList
         grdList.DataSource = rst
         grdList.DataKeyNames = New String() {"Domain"}
         grdList.DataBind()
-        lblStatus.Text = CStr(CInt(Status))
+        lblStatus.Text = CStr(Status)
     End Sub
 
     Protected Sub grdList_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs) Handles grdList.PageIndexChanging

@@ -23,7 +23,7 @@ Public Class SearchEngineAdmin_Catalog
     Dim name As String
     Protected Sub cmdAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
         Dim list As List(Of CatalogAssemblyBase) = SECaching.ConfigCaching.SearchConfigCaching.GetCatalogAssembly()
-        Dim s As New BLL.AutoMatch.CatalogAssembly
+        Dim catalogAssembly As New BLL.AutoMatch.CatalogAssembly
         ' Edit mode is known only from the button caption that GridView1_RowEditing sets; any
         ' other caption adds a new entry.
         If cmdAdd.Text = "修改" Then
@@ -39,7 +39,7 @@ Public Class SearchEngineAdmin_Catalog
             list.Add(New Entity.AutoMatch.CatalogAssemblyBase(txtName.Text.Trim, txtChineseName.Text.Trim))
         End If
 
-        s.Write(list)
+        catalogAssembly.Write(list)
 
         ' An empty value box skips WriteCatalog, so clearing the box never reaches the stored
         ' values.

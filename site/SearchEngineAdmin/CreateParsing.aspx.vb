@@ -63,13 +63,13 @@ Partial Class SearchEngineAdmin_CreateParsing
         ' IsFilePath is stored as "flag:text". An unchecked box gives "0:", and a checked one
         ' gives "1:" plus the chosen parser's display text, not its value. RowEditing later
         ' matches that text with FindByText.
-        Dim peasingDirectory As String = "0:"
+        Dim isFilePath As String = "0:"
         If (cbIsFilePath.Checked) Then
-            peasingDirectory = "1:" & ddlUrlParsing.SelectedItem.Text
+            isFilePath = "1:" & ddlUrlParsing.SelectedItem.Text
         Else
-            peasingDirectory = "0:"
+            isFilePath = "0:"
         End If
-        field.IsFilePath = peasingDirectory
+        field.IsFilePath = isFilePath
         If Me.cmdAdd.Text <> "修改" Then
             parsingType.Fields.Add(field)
         End If
@@ -86,7 +86,7 @@ Partial Class SearchEngineAdmin_CreateParsing
         If (txtParsingName.Text.Trim = String.Empty) Then
             Exit Sub
         End If
-        Dim tBase As New Entity.Config.ParsingTypeBase
+        Dim tBase As Entity.Config.ParsingTypeBase
         tBase = SECaching.ConfigCaching.SearchConfigCaching.ParsingType(txtParsingName.Text.Trim)
         If (tBase Is Nothing) Then
             Exit Sub
@@ -194,22 +194,22 @@ Partial Class SearchEngineAdmin_CreateParsing
     End Sub
 
     Protected Sub GridView1_RowDeleting(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewDeleteEventArgs) Handles GridView1.RowDeleting
-        Dim parsingType_Bll As New BLL.ParsingType
+        Dim bllParsingType As New BLL.ParsingType
         If txtParsingName.Enabled = False Then
             parsingType = SECaching.ConfigCaching.SearchConfigCaching.ParsingType(txtParsingName.Text.Trim)
         End If
         If Not (parsingType Is Nothing) Then
-            Dim nam As String = GridView1.DataKeys(e.RowIndex).Value.ToString()
+            Dim fieldName As String = GridView1.DataKeys(e.RowIndex).Value.ToString()
             ' Removing an item invalidates the For Each enumerator, so the loop must exit right
             ' after the first match. Only the first field with that name is removed.
             For Each field As Entity.Config.FieldBase In parsingType.Fields
-                If (field.Name = nam) Then
+                If (field.Name = fieldName) Then
                     parsingType.Fields.Remove(field)
                     Exit For
                 End If
             Next
             ' This write uses the query-string name, while cmdAdd uses the text box.
-            parsingType_Bll.Write(parsingType, Request.QueryString("ParsingName"))
+            bllParsingType.Write(parsingType, Request.QueryString("ParsingName"))
             bindParsingType()
         End If
     End Sub

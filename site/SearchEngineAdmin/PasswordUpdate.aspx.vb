@@ -8,11 +8,11 @@ Partial Class AdAdmin_PasswordUpdate
     Protected Sub cmdAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
         If Not Page.IsValid Then Exit Sub
         Dim bllAdmin As New BLL.Admin()
-        Dim Entity As New Entity.AdminBase()
-        Entity.AdminID = CStr(Session("AdminID"))
-        Entity.Password = CShared.MD5(Entity.AdminID.ToLower + "PASSWORD_SALT_PLACEHOLDER" + txtPassword.Text)
+        Dim admin As New Entity.AdminBase()
+        admin.AdminID = CStr(Session("AdminID"))
+        admin.Password = CShared.MD5(admin.AdminID.ToLower + "PASSWORD_SALT_PLACEHOLDER" + txtPassword.Text)
 
-        If bllAdmin.PasswordUpdate(Entity) Then
+        If bllAdmin.PasswordUpdate(admin) Then
             lblMessage.Text = "已更新成功"
             txtPassword.Text = ""
             txtRePassword.Text = ""
