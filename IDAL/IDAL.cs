@@ -37,7 +37,7 @@ namespace IDAL
         bool DownloadBegin(string strDomain);
         bool AnalysisBegin(string strDomain);
         bool AnalysisEnd(string strDomain);
-        bool CongifUpdate(string strDomain, string strTagName);
+        bool ConfigUpdate(string strDomain, string strTagName);
         bool XmlFileAdd(string strSavePath, string type);
         DataSet GetDomain(int Status);
     }

@@ -810,7 +810,7 @@ namespace SQLDAL
         /// <summary>
         /// 配置文件保存
         /// </summary>
-        public bool CongifUpdate(string strDomain, string strTagName)
+        public bool ConfigUpdate(string strDomain, string strTagName)
         {
             SqlParameter[] param = {
                    new SqlParameter("@Domain", SqlDbType.VarChar,100),new SqlParameter("@TagName", SqlDbType.VarChar,100)			

@@ -96,8 +96,7 @@ namespace BLL
         /// </summary>
         public DomainBase AnalysisLoad()
         {
-            DomainBase domainBase = domain.AnalysisLoad();//加载未解析的域名
-            return domainBase;
+            return domain.AnalysisLoad();//加载未解析的域名
         }
 
         /// <summary>
@@ -207,9 +206,9 @@ namespace BLL
         /// <param name="strDomain"></param>
         /// <param name="strTagName"></param>
         /// <returns></returns>
-        public bool CongifUpdate(string strDomain, string strTagName)
+        public bool ConfigUpdate(string strDomain, string strTagName)
         {
-            return domain.CongifUpdate(strDomain, strTagName);
+            return domain.ConfigUpdate(strDomain, strTagName);
         }
 
         /// <summary>

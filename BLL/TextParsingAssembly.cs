@@ -14,11 +14,11 @@ namespace BLL
         /// <summary>
         /// 写入文本节点库
         /// </summary>
-        /// <param name="TextParing"></param>
+        /// <param name="TextParsing"></param>
         /// <returns></returns>
-        public bool Write(TextParsingAssemblyBase TextParing)
+        public bool Write(TextParsingAssemblyBase TextParsing)
         {
-            return textAssembly.Write(TextParing);
+            return textAssembly.Write(TextParsing);
         }
     }
 }

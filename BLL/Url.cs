@@ -133,15 +133,13 @@ namespace BLL
         /// <returns></returns>
         public bool UrlDownLoadEnd(List<UrlBase> uBase)
         {
-            bool bResult = false;
             // A null list throws here, unlike URLAnalysEnd, and the result of each update is
             // ignored.
             foreach (UrlBase urlBase in uBase)
             {
                 URLDownloaded(urlBase);
             }
-            bResult = true;
-            return bResult;
+            return true;
         }
 
         /// <summary>

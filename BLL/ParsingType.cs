@@ -35,8 +35,8 @@ namespace BLL
         public bool CreateStore(string ParsingType)
         {
             // Gets a new store object from the factory on each call instead of a shared one.
-            IParsingTypeStore create = DALFactory.DataAccess.CreateParsingTypeStore();
-            return create.CreateStore(ParsingType);
+            IParsingTypeStore store = DALFactory.DataAccess.CreateParsingTypeStore();
+            return store.CreateStore(ParsingType);
         }
 
     }
