@@ -515,14 +515,12 @@ Public Class CShared
             Dim byte2 As Byte = 0
             Dim byte3 As Byte = 0
             Dim byte4 As Byte = 0
-            Dim btmp As Short
 
             ' Seek(0, Begin) returns 0, so the stream is always left at the start, with any
             ' mark still unread.
             Dim ireadpos As Long = stream.Seek(0, SeekOrigin.Begin)
             stream.Seek(0, SeekOrigin.Begin)
-            btmp = CShort(stream.ReadByte())
-            byte1 = CByte(btmp)
+            byte1 = CByte(stream.ReadByte())
             byte2 = CByte(stream.ReadByte())
             If stream.Length >= 3 Then
                 byte3 = CByte(stream.ReadByte())
