@@ -60,7 +60,7 @@ namespace SpiderManage
 					Encod = GetCharType(resp.ContentType.ToString());
 					SReader = new System.IO.StreamReader(stream, System.Text.Encoding.GetEncoding(Encod));
 				}
-				result = Components.Disk.SaveFile(Components.Disk.CheckAndCreatFile(Path,true), SReader.ReadToEnd(), Encod);
+				result = Components.Disk.SaveFile(Components.Disk.CheckAndCreateFile(Path,true), SReader.ReadToEnd(), Encod);
 			}
 			catch (Exception ex)
 			{
@@ -133,7 +133,7 @@ namespace SpiderManage
 			// A path of two characters or fewer means the text is returned without being saved.
 			if (Path.Length > 2)
 			{
-				Components.Disk.SaveFile(Components.Disk.CheckAndCreatFile(Path,true), result, Encod);
+				Components.Disk.SaveFile(Components.Disk.CheckAndCreateFile(Path,true), result, Encod);
 			}
 			return result;
 		}

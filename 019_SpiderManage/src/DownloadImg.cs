@@ -38,7 +38,7 @@ namespace SpiderManage
 				response = (HttpWebResponse)request.GetResponse();
 				//创建本地文件写入流
 				sourimg = new System.Drawing.Bitmap(response.GetResponseStream());
-				sourimg.Save(Components.Disk.CheckAndCreatFile(Path,true).Replace('\\', System.IO.Path.DirectorySeparatorChar));
+				sourimg.Save(Components.Disk.CheckAndCreateFile(Path,true).Replace('\\', System.IO.Path.DirectorySeparatorChar));
 			}
 			catch (Exception e)
 			{

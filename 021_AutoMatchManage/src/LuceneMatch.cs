@@ -27,7 +27,7 @@ namespace AutoMatchManage
             {
                 RAMDirectory ramDirectory = SECaching.CatalogCache.GetRamDirector(CatalogName);
                 searcher = new IndexSearcher(ramDirectory);
-                key = StringUtility.FilteCode(key);
+                key = StringUtility.FilterCode(key);
                 if (string.IsNullOrEmpty(key.Trim()))
                 {
                     return string.Empty;

@@ -41,10 +41,10 @@ namespace Components
             // Keeps the drive letter before the colon, so "D:\data" checks drive "D". A path
             // without a colon (Unix) is checked as it is.
             if (FilePath.IndexOf(":") > 0) FilePath = FilePath.Substring(0, FilePath.IndexOf(":"));
-            DriveInfo drivei = new DriveInfo(FilePath);
+            DriveInfo drive = new DriveInfo(FilePath);
 
             // Needs strictly more than 200,000,000 bytes free.
-            if (drivei.TotalFreeSpace > 200000000)  //200M
+            if (drive.TotalFreeSpace > 200000000)  //200M
             {
                 return true;
             }
@@ -102,7 +102,7 @@ namespace Components
             return File.Exists(strPath);
         }
 
-        public static string CheckAndCreatFile(string strFileName, bool boolDelExist)
+        public static string CheckAndCreateFile(string strFileName, bool boolDelExist)
         {
             if (File.Exists(strFileName))
             {
@@ -111,7 +111,7 @@ namespace Components
                 if (boolDelExist)
                 {
                     File.Delete(strFileName);
-                    CreatFile(strFileName);
+                    CreateFile(strFileName);
                 }
             }
             else
@@ -126,19 +126,19 @@ namespace Components
                         Directory.CreateDirectory(strPath);
                     }
                 }
-                CreatFile(strFileName);
+                CreateFile(strFileName);
             }
             return strFileName;
         }
 
-        public static void CreatFile(string strFileName)
+        public static void CreateFile(string strFileName)
         {
             // FileMode.Create truncates an existing file to zero length.
             FileStream fs = new FileStream(strFileName, FileMode.Create);
             fs.Close();
         }
 
-        public static void CreatDefaultXml(string strFileName)
+        public static void CreateDefaultXml(string strFileName)
         {
             string strXmlDefaultConfig = "<?xml version=\"1.0\" encoding=\"gb2312\"?>" + "<configuration></configuration>";
 

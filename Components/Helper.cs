@@ -21,7 +21,6 @@ namespace Components
         public static MethodInfo[] GetMethods(Assembly a)
         {
             ArrayList list = new ArrayList();
-            MethodInfo[] Method = null;
             foreach (Module module in a.GetModules())
             {
                 // GetTypes throws ReflectionTypeLoadException if any type in the module cannot be
@@ -37,18 +36,16 @@ namespace Components
                     }
                 }
             }
-            Method = (MethodInfo[])list.ToArray(typeof(MethodInfo));
-            return Method;
+            return (MethodInfo[])list.ToArray(typeof(MethodInfo));
         }
 
         /// <summary>
         /// 获取程序集中所有属性
         /// </summary>
         /// <param name="a">程序集</param>
-        public static PropertyInfo[] GetPropertys(Assembly a)
+        public static PropertyInfo[] GetProperties(Assembly a)
         {
             ArrayList list = new ArrayList();
-            PropertyInfo[] temp = null;
             foreach (Module module in a.GetModules())
             {
                 foreach (Type type in module.GetTypes())
@@ -60,8 +57,7 @@ namespace Components
                     }
                 }
             }
-            temp = (PropertyInfo[])list.ToArray(typeof(PropertyInfo));
-            return temp;
+            return (PropertyInfo[])list.ToArray(typeof(PropertyInfo));
         }
     }
 
@@ -95,11 +91,11 @@ namespace Components
             int recty = 0;
 
             #region 添加品质控制
-            Encoder qualityEncorder = Encoder.Quality;
+            Encoder qualityEncoder = Encoder.Quality;
             EncoderParameters jpgParams = new EncoderParameters(1);
             // Quality 90 on the 0–100 scale. The same parameters are passed to whichever encoder
             // was chosen.
-            EncoderParameter jpgParam = new EncoderParameter(qualityEncorder, 90L);
+            EncoderParameter jpgParam = new EncoderParameter(qualityEncoder, 90L);
             jpgParams.Param[0] = jpgParam;
             #endregion
             int tempWidth = ThumbnailWidth;
@@ -286,9 +282,9 @@ namespace Components
             ImageCodecInfo imageFormat;
 
             #region 添加品质控制
-            Encoder qualityEncorder = Encoder.Quality;
+            Encoder qualityEncoder = Encoder.Quality;
             EncoderParameters jpgParams = new EncoderParameters(1);
-            EncoderParameter jpgParam = new EncoderParameter(qualityEncorder, 90L);
+            EncoderParameter jpgParam = new EncoderParameter(qualityEncoder, 90L);
             jpgParams.Param[0] = jpgParam;
             #endregion
 
@@ -449,17 +445,15 @@ namespace Components
             // The lazy match removes each script block only up to its own closing tag. IgnoreCase
             // also catches upper-case tags.
             System.Text.RegularExpressions.Regex regex = new System.Text.RegularExpressions.Regex(@"<script[^>]*>((.|\n)*?)</script>", ((System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline)));
-            string s2 = regex.Replace(text, "");
-            return s2;
+            return regex.Replace(text, "");
         }
         public static string StripStyle(string text)
         {
             // (.|\n) lets the match span lines even without Singleline.
             System.Text.RegularExpressions.Regex regStyle = new System.Text.RegularExpressions.Regex("<style[^>]*>((.|\n)*?)</style>", ((System.Text.RegularExpressions.RegexOptions.IgnoreCase)));
-            string s2 = regStyle.Replace(text, "");
-            return s2;
+            return regStyle.Replace(text, "");
         }
-        public static string FilteCode(string text)
+        public static string FilterCode(string text)
         {
             // Each entry is removed everywhere, in array order. A repeated entry has nothing left
             // to remove the second time.
@@ -477,13 +471,13 @@ namespace Components
             try
             {
                 // Stop words are matched against text that has already lost its punctuation.
-                inString = FilteCode(inString);
-                foreach (string stopWords in StopWords)
+                inString = FilterCode(inString);
+                foreach (string stopWord in StopWords)
                 {
                     // Null and empty entries are skipped because String.Replace rejects an empty
                     // search string.
-                    if (!String.IsNullOrEmpty(stopWords))
-                        inString = inString.Replace(stopWords, "");
+                    if (!String.IsNullOrEmpty(stopWord))
+                        inString = inString.Replace(stopWord, "");
                 }
                 return inString;
             }
