@@ -13,7 +13,7 @@ namespace DALFactory
 
             // Here the class name must be fully qualified in configuration and is independent of
             // the assembly name; null results behave as in DataAccess.
-            object objType = (object)Assembly.Load(assembly).CreateInstance(nameClass);
+            object objType = Assembly.Load(assembly).CreateInstance(nameClass);
             return (Analyzer)objType;
         }
 
@@ -26,7 +26,7 @@ namespace DALFactory
             string assembly = ComponentCaching.IndexDataAssembly;
             string nameClass = ComponentCaching.IndexDataClass;
 
-            object objType = (object)Assembly.Load(assembly).CreateInstance(nameClass);
+            object objType = Assembly.Load(assembly).CreateInstance(nameClass);
             return (IDAL.IIndexData)objType;
         }
     }

@@ -38,7 +38,7 @@ namespace DALFactory
             // CreateInstance returns null when no type has that full name, and the cast then
             // yields null instead of throwing; the type also needs a public parameterless
             // constructor.
-            object objType = (object)Assembly.Load(path).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(path).CreateInstance(ClassNamespace);
             // The cast throws InvalidCastException if the loaded class does not implement the
             // interface.
             return (IDAL.IDomain)objType;
@@ -51,7 +51,7 @@ namespace DALFactory
         public static IDAL.IAdmin CreateAdmin()
         {
             string ClassNamespace = path + ".Admin";
-            object objType = (object)Assembly.Load(path).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(path).CreateInstance(ClassNamespace);
             return (IDAL.IAdmin)objType;
         }
         /// <summary>
@@ -61,7 +61,7 @@ namespace DALFactory
         public static IDAL.IShieldDomain CreateShieldDomain()
         {
             string ClassNamespace = path + ".ShieldDomain";
-            object objType = (object)Assembly.Load(path).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(path).CreateInstance(ClassNamespace);
             return (IDAL.IShieldDomain)objType;
         }
         /// <summary>
@@ -71,7 +71,7 @@ namespace DALFactory
         public static IDAL.IUrl CreateUrl()
         {
             string ClassNamespace = path + ".Url";
-            object objType = (object)Assembly.Load(path).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(path).CreateInstance(ClassNamespace);
             return (IDAL.IUrl)objType;
         }
         /// <summary>
@@ -83,7 +83,7 @@ namespace DALFactory
             // Results come from the assembly named by ResultDAL, not from the general service
             // assembly.
             string ClassNamespace = resultPath + ".Result";
-            object objType = (object)Assembly.Load(resultPath).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(resultPath).CreateInstance(ClassNamespace);
             return (IDAL.IResult)objType;
         }
         /// <summary>
@@ -93,7 +93,7 @@ namespace DALFactory
         public static IDAL.IXMLFile CreateXMLFile()
         {
             string ClassNamespace = path + ".XMLFile";
-            object objType = (object)Assembly.Load(path).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(path).CreateInstance(ClassNamespace);
             return (IDAL.IXMLFile)objType;
         }
         /// <summary>
@@ -105,7 +105,7 @@ namespace DALFactory
             // DomainConfig, UrlAssembly and TextParsingAssembly all resolve from the assembly
             // named by DomainConfigDAL.
             string ClassNamespace = domainConfigPath + ".DomainConfig";
-            object objType = (object)Assembly.Load(domainConfigPath).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(domainConfigPath).CreateInstance(ClassNamespace);
             return (IDAL.IDomainConfig)objType;
         }
         /// <summary>
@@ -116,7 +116,7 @@ namespace DALFactory
         {
             // ParsingType and MatchCatalog both resolve from the assembly named by ParsingTypeDAL.
             string ClassNamespace = parsingTypePath + ".ParsingType";
-            object objType = (object)Assembly.Load(parsingTypePath).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(parsingTypePath).CreateInstance(ClassNamespace);
             return (IDAL.IParsingType)objType;
         }
         /// <summary>
@@ -126,7 +126,7 @@ namespace DALFactory
         public static IDAL.IUrlAssembly CreateUrlAssembly()
         {
             string ClassNamespace = domainConfigPath + ".UrlAssembly";
-            object objType = (object)Assembly.Load(domainConfigPath).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(domainConfigPath).CreateInstance(ClassNamespace);
             return (IDAL.IUrlAssembly)objType;
         }
         /// <summary>
@@ -138,7 +138,7 @@ namespace DALFactory
             // The catalog classes sit one namespace deeper, under AutoMatch, so the class name
             // here becomes CatalogDAL + ".AutoMatch.Catalog".
             string ClassNamespace = ComponentCaching.CatalogDAL + ".AutoMatch.Catalog";
-            object objType = (object)Assembly.Load(ComponentCaching.CatalogDAL).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(ComponentCaching.CatalogDAL).CreateInstance(ClassNamespace);
 
             return (IDAL.AutoMatch.ICatalog)objType;
         }
@@ -149,7 +149,7 @@ namespace DALFactory
         public static IDAL.AutoMatch.ICatalogAssembly CreateCatalogAssembly()
         {
             string ClassNamespace = ComponentCaching.CatalogDAL + ".AutoMatch.CatalogAssembly";
-            object objType = (object)Assembly.Load(ComponentCaching.CatalogDAL).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(ComponentCaching.CatalogDAL).CreateInstance(ClassNamespace);
 
             return (IDAL.AutoMatch.ICatalogAssembly)objType;
         }
@@ -160,7 +160,7 @@ namespace DALFactory
         public static IDAL.ITextParsingAssembly CreateTextParsingAssembly()
         {
             string ClassNamespace = domainConfigPath + ".TextParsingAssembly";
-            object objType = (object)Assembly.Load(domainConfigPath).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(domainConfigPath).CreateInstance(ClassNamespace);
             return (IDAL.ITextParsingAssembly)objType;
         }
         /// <summary>
@@ -172,7 +172,7 @@ namespace DALFactory
             // ResultDAL is read fresh on every call here, unlike the resultPath field that
             // CreateResult uses.
             string ClassNamespace = ComponentCaching.ResultDAL + ".ParsingTypeStore";
-            object objType = (object)Assembly.Load(ComponentCaching.ResultDAL).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(ComponentCaching.ResultDAL).CreateInstance(ClassNamespace);
             return (IDAL.IParsingTypeStore)objType;
 
         }
@@ -183,7 +183,7 @@ namespace DALFactory
         public static IDAL.IMatchCatalog CreateMatchCatalog()
         {
             string ClassNamespace = parsingTypePath + ".MatchCatalog";
-            object objType = (object)Assembly.Load(parsingTypePath).CreateInstance(ClassNamespace);
+            object objType = Assembly.Load(parsingTypePath).CreateInstance(ClassNamespace);
             return (IDAL.IMatchCatalog)objType;
         }
 
