@@ -25,10 +25,10 @@ namespace Entity.Config
         /// FieldGroups is stored by reference. The UrlFilter parameter is a single string while the
         /// property is an array, and the array stays null until the property is assigned.
         /// </summary>
-        public TextParsingBase(string Name, string AssmblyName, string ClassName, string UrlFilter, List<FieldGroupBase> FieldGroups)
+        public TextParsingBase(string Name, string AssemblyName, string ClassName, string UrlFilter, List<FieldGroupBase> FieldGroups)
         {
             FName = Name;
-            FAssemblyName = AssmblyName;
+            FAssemblyName = AssemblyName;
             FClassName = ClassName;
             FFieldGroups = FieldGroups;
         }

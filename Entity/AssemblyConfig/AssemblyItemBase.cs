@@ -64,10 +64,10 @@ namespace Entity.AssemblyConfig
         /// Takes Name, ChineseName, assembly, class, unlike UrlParsingBase, which takes Name,
         /// AssemblyName, ClassName. All are strings, so swapped arguments still compile.
         /// </summary>
-        public AssemblyItemBase(string Name, string ChineseName,string AssmblyName, string ClassName)
+        public AssemblyItemBase(string Name, string ChineseName,string AssemblyName, string ClassName)
         {
             FName = Name;
-            FAssemblyName = AssmblyName;
+            FAssemblyName = AssemblyName;
             FClassName = ClassName;
             FChineseName = ChineseName;
         }

@@ -19,9 +19,9 @@ namespace Entity.BerkeleyDB
         /// Stores the given list itself rather than a copy, so the caller and this object share it.
         /// A null argument is kept as null.
         /// </summary>
-        public ObjectConfigBase(string Parimary, List<string> SecondaryPrimarys)
+        public ObjectConfigBase(string Primary, List<string> SecondaryPrimarys)
         {
-            FPrimary = Parimary;
+            FPrimary = Primary;
             FSecondaryPrimarys = SecondaryPrimarys;
         }
 
