@@ -35,7 +35,6 @@ Public Class global_asax
     Protected Sub Application_BeginRequest(ByVal sender As Object, ByVal e As EventArgs)
         Dim AbsolutePath As String
         Dim currentExtension As String
-        Dim r As String = String.Empty
         Dim usrURL = New Uri(Current.Request.Url.ToString)
         AbsolutePath = usrURL.AbsolutePath
         '对于像 /SearchEngineweb/shtml/时政/2013/0924/20780.html 这样的时事文章详情请求将被重写
