@@ -18,20 +18,20 @@ Partial Class Default2
         End If
 
         PageTitle = Server.HtmlEncode(Request.QueryString("Key"))
-        Dim s As SearchConfig.SearchConfigBase = ConfigCaching.SearchConfigCaching.GetSearchConfig(Request.QueryString("ParsingType"))
-        If s Is Nothing Then
+        Dim config As SearchConfig.SearchConfigBase = ConfigCaching.SearchConfigCaching.GetSearchConfig(Request.QueryString("ParsingType"))
+        If config Is Nothing Then
             Exit Sub
         End If
         If Not Integer.TryParse(Request.QueryString("PageIndex"), objSearch.PageIndex) Then
             objSearch.PageIndex = 1
         End If
-        objSearch.PageSize = s.PageSize
+        objSearch.PageSize = config.PageSize
 
 
-        Dim ClauseArr(s.BooleanClauses.Length - 1) As BooleanClause.Occur
+        Dim ClauseArr(config.BooleanClauses.Length - 1) As BooleanClause.Occur
 
         Dim idx As Int16 = 0
-        For Each strClause As String In s.BooleanClauses
+        For Each strClause As String In config.BooleanClauses
             Select Case strClause.ToUpper()
                 Case "MUST"
                     ClauseArr(idx) = BooleanClause.Occur.MUST
@@ -43,10 +43,10 @@ Partial Class Default2
 
             idx = CShort(idx + 1)
         Next
-        Dim dt As System.Data.DataTable = objSearch.Search(Request.QueryString("ParsingType").Trim(), s.SearchFields, Request.QueryString("Key").Trim(), s.BindFields, ClauseArr)
+        Dim dt As System.Data.DataTable = objSearch.Search(Request.QueryString("ParsingType").Trim(), config.SearchFields, Request.QueryString("Key").Trim(), config.BindFields, ClauseArr)
         If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
             TotalMessage = objSearch.RecordCount
-            CreatePage(TotalMessage, objSearch.PageCount, CShort(s.PageSize), objSearch.PageIndex)
+            CreatePage(TotalMessage, objSearch.PageCount, CShort(config.PageSize), objSearch.PageIndex)
             dtlArticle.DataSource = dt
             dtlArticle.DataBind()
 

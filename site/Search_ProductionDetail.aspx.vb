@@ -7,12 +7,12 @@ Partial Public Class Search_ProductionDetail
 
     Public PageTitle As String
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim s As LuceneDAL.Snapshot
+        Dim snapshot As LuceneDAL.Snapshot
         Dim SnapsDic As Dictionary(Of String, String)
         If Not Page.IsPostBack Then
             If Not String.IsNullOrEmpty(Request.QueryString("Guid")) And Not String.IsNullOrEmpty(Request.QueryString("ParsingType")) Then
-                s = New LuceneDAL.Snapshot
-                SnapsDic = s.GetSnapshot(Request.QueryString("ParsingType"), Request.QueryString("Guid"))
+                snapshot = New LuceneDAL.Snapshot
+                SnapsDic = snapshot.GetSnapshot(Request.QueryString("ParsingType"), Request.QueryString("Guid"))
                 If Not SnapsDic Is Nothing Then
                     ' a type with no Name field (Article, Photo) takes its first stored field as the title
                     Dim strName As String = If(SnapsDic.ContainsKey("Name"), "Name", SnapsDic.Keys.First())
