@@ -38,17 +38,14 @@ namespace FormatterDAL
             using (FileStream filestream = new FileStream(ConfigCaching.ComponentCaching.ResultSavePath + FilePath, FileMode.Open))
             {
                 filestream.Seek(0, SeekOrigin.Begin);
-                DataTable objectForSerial = (DataTable)binFormatter.Deserialize(filestream);
-                return objectForSerial;
+                return (DataTable)binFormatter.Deserialize(filestream);
             }
         }
         private string CreateSavePath(string ParsingType)
         {
-            string FilePath = ParsingType ;
             DateTime Now = System.DateTime.Now;
             // A Guid ends the name, so two saves in the same millisecond get files of their own.
-            FilePath = ParsingType + @"\" + Now.ToShortDateString() + @"\" +Now.ToShortTimeString().Replace(":","")+Now.Millisecond+ "_" + Guid.NewGuid().ToString("N") + ".bin";
-            return FilePath;
+            return ParsingType + @"\" + Now.ToShortDateString() + @"\" +Now.ToShortTimeString().Replace(":","")+Now.Millisecond+ "_" + Guid.NewGuid().ToString("N") + ".bin";
         }
     }
 }

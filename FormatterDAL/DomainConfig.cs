@@ -15,8 +15,7 @@ namespace FormatterDAL
              using (FileStream filestream = new FileStream(DomainName + ".bin", FileMode.Open))
              {
                  filestream.Seek(0, SeekOrigin.Begin);
-                 Entity.Config.DomainConfigBase objectForSerial =(DomainConfigBase)binFormatter.Deserialize(filestream);
-                 return objectForSerial;
+                 return (DomainConfigBase)binFormatter.Deserialize(filestream);
              }
         }
 
