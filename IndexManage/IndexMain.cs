@@ -36,15 +36,15 @@ namespace IndexManage
                 workItemsGroup = _smartThreadPool.CreateWorkItemsGroup(indexThreadNum);//创建线程组
 
                 TextParsingAssembly tpa = new TextParsingAssembly();
-                TextParsingAssemblyBase tpasb = SearchConfigCaching.TextParsingAssembly();
-                if (tpasb == null)
+                TextParsingAssemblyBase parsingTypes = SearchConfigCaching.TextParsingAssembly();
+                if (parsingTypes == null)
                     return;
-                if (tpasb.Assemblys.Count == 0)
+                if (parsingTypes.Assemblys.Count == 0)
                     return;
 
                 // Each data type is indexed on the calling thread, one after another, until its
                 // records run out. A stop request skips the remaining types.
-                foreach (AssemblyItemBase item in tpasb.Assemblys)
+                foreach (AssemblyItemBase item in parsingTypes.Assemblys)
                 {
                     if (ComponentCaching.IndexServiceStatus == true)
                         StartThread(item.Name);
@@ -64,7 +64,7 @@ namespace IndexManage
         /// </summary>
         private int ThreadStatusTest()
         {
-            int _task_Num = -1;
+            int taskNum = -1;
             for (int i = 0; i < indexThreadNum; i++)
             {
                 if (itemResult[i] != null)
@@ -72,16 +72,16 @@ namespace IndexManage
                     if (!itemResult[i].IsCompleted)
                         continue;
                     else
-                        _task_Num = i;
+                        taskNum = i;
                     break;
                 }
                 else
                 {
-                    _task_Num = i;
+                    taskNum = i;
                     break;
                 }
             }
-            return _task_Num;
+            return taskNum;
         }
 
         private object StartThread(object obj)
