@@ -20,11 +20,11 @@ namespace LuceneDAL
     /// </summary>
     public class DataIndex
     {
-        private Analyzer analy;
+        private Analyzer analyzer;
         private IndexWriter fsWrite;
         public DataIndex()
         {
-            analy = IndexFactory.CreateAnalyzer();
+            analyzer = IndexFactory.CreateAnalyzer();
         }
         /// <summary>
         /// 建立索引
@@ -53,18 +53,18 @@ namespace LuceneDAL
                 // configured columns failed the check.
                 return ResetAllStatus(Table);
             }
-            bool Flage;
+            bool flag;
             Dictionary<string, int> ResultStatus;
             try
             {
-                // Flage is reset for each row; false means a required field was empty and the row
+                // The flag is reset for each row; false means a required field was empty and the row
                 // is skipped.
-                Flage = true;
+                flag = true;
                 ResultStatus = new Dictionary<string, int>();
                 CreateFsDirectory(DataType);
                 foreach (DataRow dr in Table.Rows)
                 {
-                    Flage = true;
+                    flag = true;
                     Lucene.Net.Documents.Document doc
                         = new Lucene.Net.Documents.Document();
                     foreach (FieldBase field in PType.Fields)
@@ -124,7 +124,7 @@ namespace LuceneDAL
                                 // stops the remaining fields, but the system fields below are
                                 // still added to the unused document.
                                 ResultStatus.Add(dr["Guid"].ToString(), 5);
-                                Flage = false;
+                                flag = false;
                                 break;
                             }
                         }
@@ -143,7 +143,7 @@ namespace LuceneDAL
                     // the next row.
                     try
                     {
-                        if (Flage)
+                        if (flag)
                         {
                             fsWrite.AddDocument(doc);
                         }
@@ -157,7 +157,7 @@ namespace LuceneDAL
                         ResultStatus.Add(dr["Guid"].ToString(), 4);
                     }
                     // Throttles indexing by a configured delay per row, including skipped rows.
-                    Thread.Sleep((int)ComponentCaching.IndexSleep);
+                    Thread.Sleep(ComponentCaching.IndexSleep);
                 }
                 // The writer is closed here and, when an exception reaches the outer catch, there, so
                 // its write lock never outlives the call.
@@ -191,11 +191,11 @@ namespace LuceneDAL
             // appending (create=false); otherwise a new index is created.
             if (File.Exists(path + @"segments"))
             {
-                fsWrite = new IndexWriter(path, analy, false);
+                fsWrite = new IndexWriter(path, analyzer, false);
             }
             else
             {
-                fsWrite = new IndexWriter(path, analy, true);
+                fsWrite = new IndexWriter(path, analyzer, true);
             }
         }
         /// <summary>

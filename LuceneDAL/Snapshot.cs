@@ -24,13 +24,13 @@ namespace LuceneDAL
         {
             string IndexPath = ComponentCaching.IndexSavePath;
             Directory dir = FSDirectory.GetDirectory(IndexPath + ParsingType, false); //使用FSDirectory.GetDirectory方法读取本地文件夹
-            IndexSearcher Isear = new IndexSearcher(dir);
+            IndexSearcher searcher = new IndexSearcher(dir);
             // The searcher and the folder are closed on every way out, the early return too.
             try
             {
                 Query query = new TermQuery(new Term("Guid", Guid));
-                Hits hit = Isear.Search(query);
-                IndexReader reader = Isear.GetIndexReader();
+                Hits hit = searcher.Search(query);
+                IndexReader reader = searcher.GetIndexReader();
                 // Null means no document with that exact Guid exists in this type's index.
                 if (hit.Length() == 0)
                 {
@@ -57,7 +57,7 @@ namespace LuceneDAL
             }
             finally
             {
-                Isear.Close();
+                searcher.Close();
                 dir.Close();
             }
         }

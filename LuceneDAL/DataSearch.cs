@@ -44,11 +44,11 @@ namespace LuceneDAL
         /// <param name="Key">搜索关键字</param>
         /// <param name="ResultColumns">结果列</param>
         /// <returns></returns>
-        public DataTable Search(string ParsingType, string[] Fields, string Key, string[] ResultColumns, BooleanClause.Occur[] Flages)
+        public DataTable Search(string ParsingType, string[] Fields, string Key, string[] ResultColumns, BooleanClause.Occur[] Flags)
         {
             #region 完整代码
             Directory dir = FSDirectory.GetDirectory(IndexPath + ParsingType, false); //使用FSDirectory.GetDirectory方法读取本地文件夹
-            IndexSearcher Isear = new IndexSearcher(dir);
+            IndexSearcher searcher = new IndexSearcher(dir);
             // The searcher and the folder are closed on every way out, including a key that does
             // not parse.
             try
@@ -58,11 +58,9 @@ namespace LuceneDAL
                 // The key goes through the same paragraph processing used at index time, so query
                 // terms split the same way as the indexed text.
                 Key=parag.ParagraphProcess(Key);
-                Query query = MultiFieldQueryParser.Parse(Key, Fields, Flages, analyzer);
-                Hits hit = Isear.Search(query);
-                int num = hit.Length();
-
-                RecordCount = num;
+                Query query = MultiFieldQueryParser.Parse(Key, Fields, Flags, analyzer);
+                Hits hit = searcher.Search(query);
+                RecordCount = hit.Length();
                 CreatePageIndex();
                 //创建高亮器
                 //格式化器 
@@ -83,12 +81,12 @@ namespace LuceneDAL
                         // through to an empty value.
                         string content = hit.Doc(k).Get(col);
                     
-                        TermFreqVector freq = Isear.GetIndexReader().GetTermFreqVector(hit.Id(k),col);
+                        TermFreqVector freq = searcher.GetIndexReader().GetTermFreqVector(hit.Id(k),col);
                         // Only fields indexed with positions/offsets ("keyword") yield a
                         // TermPositionVector; the others skip highlighting.
                         if (freq is TermPositionVector)
                         {
-                            TermPositionVector tv = (TermPositionVector)Isear.GetIndexReader().GetTermFreqVector(hit.Id(k), col);
+                            TermPositionVector tv = (TermPositionVector)freq;
                             //将要使用的高亮文字的token放到TokenStream中 
                             TokenStream tokenStream = TokenSources.GetTokenStream(tv);
                             //取出最佳的3个片断，并使用...符号链接 
@@ -126,7 +124,7 @@ namespace LuceneDAL
             }
             finally
             {
-                Isear.Close();
+                searcher.Close();
                 dir.Close();
             }
             #endregion
