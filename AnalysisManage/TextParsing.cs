@@ -80,7 +80,7 @@ namespace AnalysisManage
                                 // Child pages are queued as "html" and carry this page's GUID and
                                 // parsing name, so their rows can later be linked to this one.
                                 childUrl = new UrlBase(_UrlBase.Domain, Url, guid, "html", 1, "", _UrlBase.Url, _UrlBase.Title, _UrlBase.UrlID, UrlParsing.GetSavePath(new System.Uri(Url), guid), "", _UrlBase.Guid,ParsingTypeName);
-                                UrlPoolCacheing.UrlAdd(_UrlBase.Domain, childUrl);
+                                UrlPoolCaching.UrlAdd(_UrlBase.Domain, childUrl);
                             }                            
                         }
                     }
@@ -173,7 +173,7 @@ namespace AnalysisManage
                                     // under a folder built from the current time.
                                     SavePath += "\\" + _UrlBase.Guid + System.IO.Path.GetExtension(objColumn);
                                     UrlBase fileUrl = new UrlBase(_UrlBase.Domain, objColumn, System.Guid.NewGuid().ToString(), FilePathInfo[1], 1, "", _UrlBase.Url, _UrlBase.Title, _UrlBase.UrlID, SavePath, _UrlBase.Title, _UrlBase.Guid, textParsingBase.Name);
-                                    UrlPoolCacheing.UrlAdd(_UrlBase.Domain, fileUrl);
+                                    UrlPoolCaching.UrlAdd(_UrlBase.Domain, fileUrl);
                                     row[textField.Field.Name] = SavePath;
                                 }
                                 else if (!textField.Field.IsNull)

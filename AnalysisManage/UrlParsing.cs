@@ -73,7 +73,7 @@ namespace AnalysisManage
                         {
                             // URLs already in this domain's pool are skipped, so a link seen twice
                             // is queued only once.
-                            if (!UrlPoolCacheing.UrlPool(_ParentUrlBase.Domain).ContainsKey(NewURL))
+                            if (!UrlPoolCaching.UrlPool(_ParentUrlBase.Domain).ContainsKey(NewURL))
                             {  
                                 LinkTitle = mTemp.Groups["LinkTitle"].Value;
                                 LinkTitle = Regex.Replace(LinkTitle, "<[^>]*>", "").Trim();
@@ -94,7 +94,7 @@ namespace AnalysisManage
                                 // with the same path never overwrite each other.
                                 ub.SavePath = GetSavePath(new Uri(ub.Url), ub.Guid);
                                 ub.FileType = _FileType;
-                                UrlPoolCacheing.UrlAdd(_ParentUrlBase.Domain, ub);
+                                UrlPoolCaching.UrlAdd(_ParentUrlBase.Domain, ub);
                             }
                         }
                     }

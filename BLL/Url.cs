@@ -161,7 +161,7 @@ namespace BLL
             try
             {
                 Url NewUrl = new Url();
-                List<UrlBase> NewUrlList = UrlPoolCacheing.NewUrlPool(Domain);
+                List<UrlBase> NewUrlList = UrlPoolCaching.NewUrlPool(Domain);
                 // The first count is read without the lock to skip locking when the pool is small;
                 // MustSave always forces a flush.
                 if (NewUrlList.Count >= ComponentCaching.NewUrlNum || MustSave)
@@ -170,7 +170,7 @@ namespace BLL
                     {
                         // The pool is read again inside the lock because another thread may have
                         // flushed it after the unlocked check.
-                        NewUrlList = UrlPoolCacheing.NewUrlPool(Domain);
+                        NewUrlList = UrlPoolCaching.NewUrlPool(Domain);
 
                         // A failed insert keeps the pool, so its URLs are tried again with the next save.
                         if (!NewUrl.NewUrlInsert(NewUrlList))

@@ -27,13 +27,13 @@ namespace SECaching
                 List<CatalogBase> items = Factory.CreateCatalog().Reader(CatalogName);
                 if (items == null)
                     return;
-                RAMDirectory director = new RAMDirectory();
+                RAMDirectory directory = new RAMDirectory();
 
                 //分词器
                 Analyzer analyzer = new WhitespaceAnalyzer();
 
                 //创建一个索引文件 人工创建  True是覆盖
-                IndexWriter writer = new IndexWriter(director, analyzer, true);
+                IndexWriter writer = new IndexWriter(directory, analyzer, true);
 
 
 
@@ -54,10 +54,10 @@ namespace SECaching
                 // The writer is closed before the cache insert so that readers only ever get a
                 // complete index.
                 writer.Close();
-                System.Web.HttpRuntime.Cache.Insert("Catalog" + CatalogName, director, dependency);
+                System.Web.HttpRuntime.Cache.Insert("Catalog" + CatalogName, directory, dependency);
             }
         }
-         public static RAMDirectory GetRamDirector(string CatalogName)
+         public static RAMDirectory GetRamDirectory(string CatalogName)
          {
              init(CatalogName);
              // Returns null when the category list could not be read.

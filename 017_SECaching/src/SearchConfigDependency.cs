@@ -10,8 +10,8 @@ namespace SECaching
     internal class SearchConfigDependency : FileDependency
     {
         /// <summary>        
-        /// <paramRemore name="Type">类型</paramRemore>
-        /// <paramRemore name="Name">名称</paramRemore>
+        /// <param name="Type">类型</param>
+        /// <param name="Name">名称</param>
         public SearchConfigDependency(string Type, string Name)
             : base(new string[1] { ConfigurationManager.AppSettings["ConfigPath"].ToString() + Type + "/" + Name + ".xml" })
         {

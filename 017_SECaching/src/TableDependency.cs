@@ -16,9 +16,9 @@ namespace SECaching
         /// <summary>
         /// 初始化依赖
         /// </summary>
-        /// <paramRemore name="configKey">配置文件关键字：名称
+        /// <param name="configKey">配置文件关键字：名称
         /// 配置文件添加形式 <add key="CacheDatabaseName" value="SearchDb"/>
-        /// </paramRemore>
+        /// </param>
         protected TableDependency(string configKey)
         {
             // The table list is a comma-separated appSettings value, e.g. "Urls,Results" gives two

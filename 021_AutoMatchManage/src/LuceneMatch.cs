@@ -25,7 +25,7 @@ namespace AutoMatchManage
             IndexSearcher searcher = null;
             try
             {
-                RAMDirectory ramDirectory = SECaching.CatalogCache.GetRamDirector(CatalogName);
+                RAMDirectory ramDirectory = SECaching.CatalogCache.GetRamDirectory(CatalogName);
                 searcher = new IndexSearcher(ramDirectory);
                 key = StringUtility.FilterCode(key);
                 if (string.IsNullOrEmpty(key.Trim()))

@@ -71,9 +71,9 @@ public class DatabaseTests
     public void FailedSaveOfNewLinksKeepsThemPooled()
     {
         string d = Unique("gone");
-        SECaching.Pool.UrlPoolCacheing.UrlAdd(d, new UrlBase(d, "http://" + d + "/a.htm", Guid.NewGuid().ToString(), "Html", 1, "A", "", "", null, "a.htm", "A", null, null));
+        SECaching.Pool.UrlPoolCaching.UrlAdd(d, new UrlBase(d, "http://" + d + "/a.htm", Guid.NewGuid().ToString(), "Html", 1, "A", "", "", null, "a.htm", "A", null, null));
         Assert.False(BLL.Url.NewUrlInsert(d, true));
-        Assert.Single(SECaching.Pool.UrlPoolCacheing.NewUrlPool(d));
+        Assert.Single(SECaching.Pool.UrlPoolCaching.NewUrlPool(d));
     }
 
     // V1/V2 domain rounds: download hands a due domain out once, its end makes it due for analysis, which hands it

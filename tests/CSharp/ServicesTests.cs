@@ -215,7 +215,7 @@ public class ServicesTests
         AnalysisManage.HtmlUrlParsing parse = new AnalysisManage.HtmlUrlParsing(page, "Html", "<a href=\"news/1.html\">新闻</a><a href=\"about.html\">关于</a>");
         parse._DomainConfig = c;
         parse.ParsingUrl();
-        Assert.Equal(new[] { "http://filter.test/news/1.html" }, SECaching.Pool.UrlPoolCacheing.NewUrlPool("filter.test").ConvertAll(u => u.Url));
+        Assert.Equal(new[] { "http://filter.test/news/1.html" }, SECaching.Pool.UrlPoolCaching.NewUrlPool("filter.test").ConvertAll(u => u.Url));
     }
 
     // Replace mode puts the matched text into the field's template.

@@ -5,7 +5,7 @@ namespace SECaching.Pool
     public class Locker
     {
         //线程锁存放
-        public static Dictionary<string, Object> LockerOjbect = GetDefaultLocker();
+        public static Dictionary<string, Object> LockerObject = GetDefaultLocker();
         private static Dictionary<string, Object> GetDefaultLocker()
         {
             Dictionary<string, Object> objs = new Dictionary<string, Object>();
@@ -19,13 +19,13 @@ namespace SECaching.Pool
         /// </summary>
         public static Object GetLocker(string Type,string Name)
         {
-            lock (LockerOjbect)
+            lock (LockerObject)
             {
-                if (LockerOjbect.ContainsKey(Type + Name))
-                    return LockerOjbect[Type + Name];
+                if (LockerObject.ContainsKey(Type + Name))
+                    return LockerObject[Type + Name];
 
-                LockerOjbect.Add(Type + Name, new object());
-                return LockerOjbect[Type + Name];
+                LockerObject.Add(Type + Name, new object());
+                return LockerObject[Type + Name];
             }
         }
         /// <summary>
@@ -33,10 +33,10 @@ namespace SECaching.Pool
         /// </summary>
         public static void RemoveLocker(string Type, string Name)
         {
-            lock (LockerOjbect)
+            lock (LockerObject)
             {
-                if (LockerOjbect.ContainsKey(Type + Name))
-                    LockerOjbect.Remove(Type + Name);
+                if (LockerObject.ContainsKey(Type + Name))
+                    LockerObject.Remove(Type + Name);
             }
         }
         

@@ -53,15 +53,8 @@ namespace SECaching.Pool
             DataTable dt = new DataTable();
             foreach (FieldBase f in config.Fields)
             {
-                if(!string.IsNullOrEmpty(f.CSType))
-                {
-                    dt.Columns.Add(f.Name);
-                }
-                else
-                {
-                    dt.Columns.Add(f.Name);
-                }
-             }
+                dt.Columns.Add(f.Name);
+            }
              dt.Columns.Add("Guid");
             dt.Columns.Add("SourceUrl");
             dt.Columns.Add("ParentGuid");

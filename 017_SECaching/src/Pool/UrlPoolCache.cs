@@ -8,7 +8,7 @@ namespace SECaching.Pool
 {
     /// <summary>
     /// Holds two cache entries per domain: "UrlPool", the set of addresses already seen, and
-    /// "NewUrlPool", the queue of found ones. Each has its own lock object in Locker.LockerOjbect
+    /// "NewUrlPool", the queue of found ones. Each has its own lock object in Locker.LockerObject
     /// under the same key.
     /// </summary>
     class UrlPoolCache
@@ -55,8 +55,7 @@ namespace SECaching.Pool
         public static Dictionary<string,string> GetUrlPool(string Domain)
         {
             init(Domain);
-            Dictionary<string,string> urlPool = (Dictionary<string, string>)System.Web.HttpRuntime.Cache[Domain + "UrlPool"];
-            return urlPool;
+            return (Dictionary<string, string>)System.Web.HttpRuntime.Cache[Domain + "UrlPool"];
         }
 
         /// <summary>
@@ -69,8 +68,7 @@ namespace SECaching.Pool
             try
             {
                 init(Domain);
-                List<UrlBase> newUrlPool = (List<UrlBase>)System.Web.HttpRuntime.Cache[Domain + "NewUrlPool"];
-                return newUrlPool;
+                return (List<UrlBase>)System.Web.HttpRuntime.Cache[Domain + "NewUrlPool"];
             }
             catch (Exception ex)
             {

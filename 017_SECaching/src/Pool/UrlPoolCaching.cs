@@ -6,7 +6,7 @@ namespace SECaching.Pool
     /// <summary>
     /// 对URLPOOLCaching实例化。
     /// </summary>
-    public class UrlPoolCacheing
+    public class UrlPoolCaching
     {
         /// <summary>
         /// 获取url池，Domain参数为搜索对象名称
