@@ -24,7 +24,7 @@ namespace AnalysisManage
         public AnalysisMain()
         {
             this.DomainThreadNum = ComponentCaching.AnalyserDomainNum;
-            this.ThreadNumPreDomain = ComponentCaching.AnalysePerDomainNum;
+            this.ThreadNumPerDomain = ComponentCaching.AnalysePerDomainNum;
         }
 
         /// <summary>

@@ -10,7 +10,7 @@ namespace ServiceManage
 {
     /// <summary>
     /// Runs up to DomainThreadNum sites at once and refills freed slots from DomainLoad. Each site
-    /// runs its own pool of ThreadNumPreDomain workers.
+    /// runs its own pool of ThreadNumPerDomain workers.
     /// </summary>
     public abstract class Manage
     {
@@ -21,7 +21,7 @@ namespace ServiceManage
         #region DomainThread
         #region System
         public int DomainThreadNum;
-        public int ThreadNumPreDomain;
+        public int ThreadNumPerDomain;
         #endregion
         #endregion
 
@@ -75,14 +75,14 @@ namespace ServiceManage
         /// </summary>
         public virtual object StartThread(object obj)
         {
-            Entity.DomainBase o_DomaniBase = (Entity.DomainBase)obj;
-            Config.DomainConfigBase mConfig = SECaching.ConfigCaching.SearchConfigCaching.DomainConfig(o_DomaniBase.DomainName);
+            Entity.DomainBase domainBase = (Entity.DomainBase)obj;
+            Config.DomainConfigBase mConfig = SECaching.ConfigCaching.SearchConfigCaching.DomainConfig(domainBase.DomainName);
             DomainLog(mConfig.Domain, "begin");
             SmartThreadPool TaskThread = new SmartThreadPool();
             // Every worker gets the same config object.
-            IWorkItemResult[] TaskItemResult = new IWorkItemResult[ThreadNumPreDomain];
-            IWorkItemsGroup GroupTask = TaskThread.CreateWorkItemsGroup(ThreadNumPreDomain);
-            for (int i = 0; i < ThreadNumPreDomain; i++)
+            IWorkItemResult[] TaskItemResult = new IWorkItemResult[ThreadNumPerDomain];
+            IWorkItemsGroup GroupTask = TaskThread.CreateWorkItemsGroup(ThreadNumPerDomain);
+            for (int i = 0; i < ThreadNumPerDomain; i++)
             {
                 TaskItemResult[i] = GroupTask.QueueWorkItem(new WorkItemCallback(StartDomainThread), mConfig);
             }
@@ -93,7 +93,7 @@ namespace ServiceManage
             while (!All_Complete)
             {
                 All_Complete = true;
-                for (NumCount = 0; NumCount < ThreadNumPreDomain; NumCount++)
+                for (NumCount = 0; NumCount < ThreadNumPerDomain; NumCount++)
                 {
                     if (TaskItemResult[NumCount].IsCompleted == false)
                     {

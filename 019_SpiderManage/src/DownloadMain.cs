@@ -14,7 +14,7 @@ namespace SpiderManage
 		public DownloadMain()
 		{
 			DomainThreadNum = ConfigCaching.ComponentCaching.SpiderDomainNum;
-			ThreadNumPreDomain = ConfigCaching.ComponentCaching.SpiderPerDomainNum;
+			ThreadNumPerDomain = ConfigCaching.ComponentCaching.SpiderPerDomainNum;
 		}
 
 		public override void StatusReset()
