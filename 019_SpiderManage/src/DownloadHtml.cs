@@ -22,7 +22,7 @@ namespace SpiderManage
 			bool result = false;
 			// gb2312 is kept as the save encoding when the reply names no charset, even though
 			// such a page is read with the default code page.
-			string Encod = "gb2312";
+			string Charset = "gb2312";
 			WebResponse resp = null;
 			System.IO.Stream stream = null;
 			System.IO.StreamReader SReader = null;
@@ -34,9 +34,9 @@ namespace SpiderManage
 				// login get no session.
 				if (Login != null)
 				{
-					if (Login.LoginCooie != null)
+					if (Login.LoginCookie != null)
 					{
-						webRequest.CookieContainer = Login.LoginCooie;
+						webRequest.CookieContainer = Login.LoginCookie;
 					}
 				}
 				resp = webRequest.GetResponse();
@@ -57,10 +57,10 @@ namespace SpiderManage
 				{
 					// The charset named by the server is used both for reading and for writing the
 					// file, so the saved text keeps the page's own encoding.
-					Encod = GetCharType(resp.ContentType.ToString());
-					SReader = new System.IO.StreamReader(stream, System.Text.Encoding.GetEncoding(Encod));
+					Charset = GetCharType(resp.ContentType);
+					SReader = new System.IO.StreamReader(stream, System.Text.Encoding.GetEncoding(Charset));
 				}
-				result = Components.Disk.SaveFile(Components.Disk.CheckAndCreateFile(Path,true), SReader.ReadToEnd(), Encod);
+				result = Components.Disk.SaveFile(Components.Disk.CheckAndCreateFile(Path,true), SReader.ReadToEnd(), Charset);
 			}
 			catch (Exception ex)
 			{
@@ -83,7 +83,7 @@ namespace SpiderManage
 
 		public string GetDownload(string Url, string Path, DownloadLogin Login)
 		{
-			string Encod = "gb2312";
+			string Charset = "gb2312";
 			string result = string.Empty;
 			WebResponse resp = null;
 			System.IO.Stream stream = null;
@@ -94,9 +94,9 @@ namespace SpiderManage
 				webRequest = (HttpWebRequest)WebRequest.Create(Url);
 				if (Login != null)
 				{
-					if (Login.LoginCooie != null)
+					if (Login.LoginCookie != null)
 					{
-						webRequest.CookieContainer = Login.LoginCooie;
+						webRequest.CookieContainer = Login.LoginCookie;
 					}
 				}
 				resp = webRequest.GetResponse();
@@ -113,8 +113,8 @@ namespace SpiderManage
 				}
 				else
 				{
-					Encod = GetCharType(resp.ContentType.ToString());
-					SReader = new System.IO.StreamReader(stream, System.Text.Encoding.GetEncoding(Encod));
+					Charset = GetCharType(resp.ContentType);
+					SReader = new System.IO.StreamReader(stream, System.Text.Encoding.GetEncoding(Charset));
 				}
 				result = SReader.ReadToEnd();
 
@@ -133,7 +133,7 @@ namespace SpiderManage
 			// A path of two characters or fewer means the text is returned without being saved.
 			if (Path.Length > 2)
 			{
-				Components.Disk.SaveFile(Components.Disk.CheckAndCreateFile(Path,true), result, Encod);
+				Components.Disk.SaveFile(Components.Disk.CheckAndCreateFile(Path,true), result, Charset);
 			}
 			return result;
 		}
@@ -141,17 +141,14 @@ namespace SpiderManage
 		/// <summary>
 		/// 获取页面编码
 		/// </summary>
-		/// <param name="tmp1"></param>
+		/// <param name="ContentType"></param>
 		/// <returns></returns>
-		private string GetCharType(string tmp1)
+		private string GetCharType(string ContentType)
 		{
-			string str4 = "";
-			str4 = tmp1;
 			// The text after "charset=" up to the next ";" is the name, without quotes; e.g.
 			// "text/html; charset=\"utf-8\"; x=1" gives "utf-8".
-			int index = str4.IndexOf("charset=") + 8;
-			str4 = str4.Substring(index, str4.Length - index).Split(';')[0].Trim().Trim('"');
-			return str4;
+			int index = ContentType.IndexOf("charset=") + 8;
+			return ContentType.Substring(index, ContentType.Length - index).Split(';')[0].Trim().Trim('"');
 		}
 
 		#endregion

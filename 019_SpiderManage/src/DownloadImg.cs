@@ -29,7 +29,7 @@ namespace SpiderManage
 				return true;
 			}
 			HttpWebResponse response = null;
-			System.Drawing.Image sourimg = null;
+			System.Drawing.Image sourceImage = null;
 			try
 			{
 				WebRequest request = WebRequest.Create(Url);
@@ -37,8 +37,8 @@ namespace SpiderManage
 				request.Timeout = 1000 * 150;
 				response = (HttpWebResponse)request.GetResponse();
 				//创建本地文件写入流
-				sourimg = new System.Drawing.Bitmap(response.GetResponseStream());
-				sourimg.Save(Components.Disk.CheckAndCreateFile(Path,true).Replace('\\', System.IO.Path.DirectorySeparatorChar));
+				sourceImage = new System.Drawing.Bitmap(response.GetResponseStream());
+				sourceImage.Save(Components.Disk.CheckAndCreateFile(Path,true).Replace('\\', System.IO.Path.DirectorySeparatorChar));
 			}
 			catch (Exception e)
 			{
@@ -52,7 +52,7 @@ namespace SpiderManage
 			{
 				// The bitmap and the response are released on success and failure alike, so their
 				// connections do not pile up.
-				if (sourimg != null) sourimg.Dispose();
+				if (sourceImage != null) sourceImage.Dispose();
 				if (response != null) response.Close();
 			}
 			return result;

@@ -16,7 +16,7 @@ namespace SpiderManage
 		/// <summary>
 		/// Never null from this class's constructor; page downloaders attach it to each request.
 		/// </summary>
-		public CookieContainer LoginCooie
+		public CookieContainer LoginCookie
 		{
 			get { return cookie; }
 		}
@@ -26,7 +26,7 @@ namespace SpiderManage
 			cookie = new CookieContainer();
 		}
 
-		public void RequsetCookie(string LoginURL, string steUrlPara)
+		public void RequestCookie(string LoginURL, string strUrlPara)
 		{
 			try
 			{
@@ -53,7 +53,7 @@ namespace SpiderManage
 
 				//ContentType = application/x-www-form-urlencoded
 
-				if (steUrlPara.Length > 0)
+				if (strUrlPara.Length > 0)
 				{
 					request.ContentType = "application/x-www-form-urlencoded";
 
@@ -61,17 +61,17 @@ namespace SpiderManage
 
 					// The body is encoded with the system default code page, so non-ASCII
 					// credentials depend on the machine's settings.
-					byte[] data = Encoding.Default.GetBytes(steUrlPara);
+					byte[] data = Encoding.Default.GetBytes(strUrlPara);
 
 					// ContentLength is the byte count, which must be known before the request
 					// stream is opened.
 					request.ContentLength = data.Length;
 
-					Stream wirter = request.GetRequestStream();
+					Stream writer = request.GetRequestStream();
 
-					wirter.Write(data, 0, data.Length);
+					writer.Write(data, 0, data.Length);
 
-					wirter.Close();
+					writer.Close();
 				}
 				// The response body is not needed; only the cookies it sets are kept.
 				HttpWebResponse response = request.GetResponse() as HttpWebResponse;
@@ -163,10 +163,9 @@ namespace SpiderManage
 		/// Fetches a page with the session cookies and returns its text read with the default code
 		/// page.
 		/// </summary>
-		public string gg(string url)
+		public string GetPage(string url)
 		{
-			string URL = url;
-            HttpWebRequest request = (HttpWebRequest)WebRequest.Create(URL);
+            HttpWebRequest request = (HttpWebRequest)WebRequest.Create(url);
 			request.CookieContainer = cookie;
 			HttpWebResponse response = (HttpWebResponse)request.GetResponse();
 			cookie.Add(response.Cookies);
@@ -180,7 +179,7 @@ namespace SpiderManage
 
 
 
-		public void Brows()
+		public void Browse()
 		{
 		}
 

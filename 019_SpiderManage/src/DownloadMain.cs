@@ -40,7 +40,7 @@ namespace SpiderManage
 			return true;
 		}
 
-				public override Entity.DomainBase DomainLoad()
+		public override Entity.DomainBase DomainLoad()
 		{
 			try
 			{

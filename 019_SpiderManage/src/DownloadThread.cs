@@ -26,7 +26,7 @@ namespace SpiderManage
 						// Credentials are joined as "UserID&Password&Parame" and posted as the
 						// form body; the cookies received are reused for every page request of
 						// this site.
-						myLogin.RequsetCookie(_DomainConfigBase.LoginInfo.LoginUrl, _DomainConfigBase.LoginInfo.UserID + "&" + _DomainConfigBase.LoginInfo.Password + "&" + _DomainConfigBase.LoginInfo.Parame);
+						myLogin.RequestCookie(_DomainConfigBase.LoginInfo.LoginUrl, _DomainConfigBase.LoginInfo.UserID + "&" + _DomainConfigBase.LoginInfo.Password + "&" + _DomainConfigBase.LoginInfo.Parame);
 					}
 				}
 				

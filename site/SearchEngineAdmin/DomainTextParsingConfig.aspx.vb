@@ -411,7 +411,7 @@ Partial Class SearchEngineAdmin_DomainTextParsingConfig
             Dim login As SpiderManage.DownloadLogin
             If Not domainConfig Is Nothing AndAlso Not String.IsNullOrEmpty(domainConfig.LoginInfo.UserID) Then
                 login = New SpiderManage.DownloadLogin
-                login.RequsetCookie(domainConfig.LoginInfo.LoginUrl, domainConfig.LoginInfo.UserID + "&" + domainConfig.LoginInfo.Password + "&" + domainConfig.LoginInfo.Parame)
+                login.RequestCookie(domainConfig.LoginInfo.LoginUrl, domainConfig.LoginInfo.UserID + "&" + domainConfig.LoginInfo.Password + "&" + domainConfig.LoginInfo.Parame)
             End If
             Dim download As SpiderManage.DownloadHtml = New SpiderManage.DownloadHtml
             Html = download.GetDownload(txtUrl.Text.Trim, "", login)
