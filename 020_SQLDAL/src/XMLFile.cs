@@ -17,7 +17,7 @@ namespace SQLDAL
 
 
         /// <summary>
-        ///  3.向数据库表[XMLFiles]添加新的XML文件
+        /// 向数据库表[XMLFiles]添加新的XML文件
         /// </summary>
         /// <param name="xmlFileBase">XMLFile对象</param>
         /// <returns>bool值</returns>
@@ -52,7 +52,7 @@ namespace SQLDAL
 
 
         /// <summary>
-        /// 10.删除某个XML文件
+        /// 删除某个XML文件
         /// </summary>
         /// <param name="xmlFileBase">XMLFile对象</param>
         /// <returns>bool值</returns>
@@ -78,7 +78,7 @@ namespace SQLDAL
         }
 
         /// <summary>
-        /// 10.更新XML文件状态
+        /// 更新XML文件状态
         /// </summary>
         /// <param name="xmlFileBase">XMLFile对象</param>
         /// <returns>bool值</returns>
@@ -108,7 +108,7 @@ namespace SQLDAL
 
 
         /// <summary>
-        /// 15.通过状态获取XML文件列表
+        /// 通过状态获取XML文件列表
         /// </summary>
         /// <param name="status">状态</param>
         /// <returns>XMLFiles</returns>
