@@ -14,8 +14,7 @@ namespace AutoMatchManage
 
         public void TaskThreadMain(string ParsingType)
         {
-            System.Collections.Generic.Dictionary<string, string> dicMatchColumns = new System.Collections.Generic.Dictionary<string, string>();
-            dicMatchColumns = GetMatchColumns(ParsingType);
+            System.Collections.Generic.Dictionary<string, string> dicMatchColumns = GetMatchColumns(ParsingType);
             // With no columns to match there is nothing to do, so the method exits before creating
             // Result.
             if (dicMatchColumns.Count == 0)

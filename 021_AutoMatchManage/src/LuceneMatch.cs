@@ -50,7 +50,7 @@ namespace AutoMatchManage
                     thisCatalog.ParentID = (hit.Doc(i).Get("ParentID")).ToString();
                     // Depth goes through Int16, so a value outside -32768..32767 throws and Match
                     // returns an empty string.
-                    thisCatalog.Depth = (int)Convert.ToInt16(hit.Doc(i).Get("Depth"));
+                    thisCatalog.Depth = Convert.ToInt16(hit.Doc(i).Get("Depth"));
                     thisCatalog.OrderBy = (hit.Doc(i).Get("OrderBy")).ToString();
 
                     // The first hit seeds the choice. A later hit replaces it only under the rules
