@@ -1,5 +1,5 @@
 -- The project's own database (MariaDB), behind the SQL Server stand-in in stubs/SqlServer.
--- Written from the callers: 020_SQLDAL (procedures and the UPDATE of URL.cs:327) and the pages/services that use them.
+-- Written from the callers: SQLDAL (procedures and the UPDATE of URL.cs:327) and the pages/services that use them.
 -- Load: mysql searchengine < db/schema.sql   (tables are kept, procedures replaced, so it may be loaded again)
 -- Parameter names are the SqlParameter names without '@'. A parameter named like a column hides that column
 -- inside a procedure, so columns are always written with their table name or alias there.
